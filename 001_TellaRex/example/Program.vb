@@ -17,5 +17,15 @@ Module Program
         For i = 0 To CInt(comp.ComponentCount) - 1
             Console.WriteLine("Component " & comp.ComponentProductName(i) & ": " & comp.ComponentKeyNodeValue(i))
         Next
+
+        Dim office As New clsOfficeVersionINFO
+        Dim apps = {"Word", "Excel", "PowerPoint", "Access"}
+        For i = 0 To office.OfficeVersionCount - 1
+            Console.WriteLine("Office " & office.OfficeVersionList.Split("|"c)(i) & ": " & office.ProductName(i) & " at " & office.InstallRootPath(i) & ", activated: " & office.BeOfficeActivated(i))
+            For a = 1 To 4
+                Console.WriteLine("  " & apps(a - 1) & ": installed " & office.BeInstall(i, a) & ", PIA " & office.BePIAInstall(i, a))
+            Next
+        Next
+        Console.WriteLine("Access OLEDB: " & office.AccessOLEDB_BitVersion)
     End Sub
 End Module

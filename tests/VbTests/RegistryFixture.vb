@@ -1,14 +1,16 @@
 ''' <summary>Writes registry fixtures into Mono's file-backed store under MONO_REGISTRY_PATH.</summary>
 Module RegistryFixture
-    ''' <summary>Removes the key and its subkeys under HKEY_LOCAL_MACHINE.</summary>
-    Public Sub ClearKey(path As String)
-        Registry.LocalMachine.DeleteSubKeyTree(path, False)
+    Public Const HKLM As String = "HKEY_LOCAL_MACHINE\"
+    Public Const HKCR As String = "HKEY_CLASSES_ROOT\"
+
+    ''' <summary>Removes the key (a full name such as HKEY_LOCAL_MACHINE\SOFTWARE\X) and its subkeys.</summary>
+    Public Sub ClearKey(fullKey As String)
+        Dim hive = If(fullKey.StartsWith(HKCR), Registry.ClassesRoot, Registry.LocalMachine)
+        hive.DeleteSubKeyTree(fullKey.Substring(fullKey.IndexOf("\"c) + 1), False)
     End Sub
 
-    ''' <summary>Sets one value under HKEY_LOCAL_MACHINE, creating the key when missing.</summary>
-    Public Sub SetValue(path As String, name As String, value As Object)
-        Using k = Registry.LocalMachine.CreateSubKey(path)
-            k.SetValue(name, value)
-        End Using
+    ''' <summary>Sets one value, creating the key when missing.</summary>
+    Public Sub SetValue(fullKey As String, name As String, value As Object)
+        Registry.SetValue(fullKey, name, value)
     End Sub
 End Module

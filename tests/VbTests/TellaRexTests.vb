@@ -1,9 +1,9 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Public Class ComponentCheckerTests
-    Const NDP As String = "SOFTWARE\Microsoft\NET Framework Setup\NDP"
-    Const VC As String = "SOFTWARE\Microsoft\VisualStudio\10.0\VC\VCRedist\x86"
-    Const ACE As String = "SOFTWARE\Microsoft\Office\14.0\Access Connectivity Engine"
+    Const NDP As String = HKLM & "SOFTWARE\Microsoft\NET Framework Setup\NDP"
+    Const VC As String = HKLM & "SOFTWARE\Microsoft\VisualStudio\10.0\VC\VCRedist\x86"
+    Const ACE As String = HKLM & "SOFTWARE\Microsoft\Office\14.0\Access Connectivity Engine"
 
     <Fact>
     Public Sub FrameworksAndComponentsFollowTheirRegistryValues()
@@ -50,8 +50,8 @@ Public Class ComponentCheckerTests
 End Class
 
 Public Class WindowsVersionInfoTests
-    Const POLICY As String = "SOFTWARE\Microsoft\Windows\CurrentVersion\Policies\System"
-    Const LSA As String = "SYSTEM\CurrentControlSet\Control\Lsa"
+    Const POLICY As String = HKLM & "SOFTWARE\Microsoft\Windows\CurrentVersion\Policies\System"
+    Const LSA As String = HKLM & "SYSTEM\CurrentControlSet\Control\Lsa"
 
     <Fact>
     Public Sub UacIsOffOnlyWhenBothPromptsAreZero()
