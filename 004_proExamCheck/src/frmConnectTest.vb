@@ -30,7 +30,7 @@ Public Class frmConnectTest
 
             WinVerInfo = New TellaRex.clsWindowsVersionINFO
 
-            ClientIP = WinVerInfo.get_IP(0)
+            ClientIP = WinVerInfo.IP(0)
             WinVerInfo = Nothing
 
             objSocket = New clsTCPClient
