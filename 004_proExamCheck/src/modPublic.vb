@@ -138,6 +138,9 @@ Module modPublic
     ''' </summary>
     Private Function QuoteArgument(ByVal sArg As String) As String
         If sArg = "" Then Return ""
+        ' Mono on Unix splits the arguments by shell rules, where only single quotes keep every
+        ' character, backslashes included, as it is.
+        If Environment.OSVersion.Platform = PlatformID.Unix Then Return "'" & sArg.Replace("'", "'\''") & "'"
         ' Text with no space, tab or quote is passed as it is.
         If sArg.IndexOfAny(New Char() {" "c, ControlChars.Tab, """"c}) < 0 Then Return sArg
         Dim sb As New StringBuilder("""")
