@@ -1,0 +1,7 @@
+namespace DortaVelCommon
+{
+    public class clsMessage
+    {
+        public string Message { get; set; }
+    }
+}
