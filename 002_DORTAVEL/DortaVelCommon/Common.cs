@@ -167,7 +167,7 @@ namespace DortaVelCommon
             {
                 foreach (KeyValuePair<string, string> item in fileLists)
                 {
-                    string sTarget = Path.Combine(sStage, item.Key.Replace('\\', Path.DirectorySeparatorChar));
+                    string sTarget = Path.Combine(sStage, "files", item.Key.Replace('\\', Path.DirectorySeparatorChar));
                     Directory.CreateDirectory(Path.GetDirectoryName(sTarget));
                     File.Copy(item.Value, sTarget, true);
                 }
@@ -191,7 +191,7 @@ namespace DortaVelCommon
                 string sRoot = Path.GetFullPath(sSourceDir).TrimEnd('\\', '/');
                 foreach (string sFile in Directory.GetFiles(sRoot, sFileFilter == "" ? "*" : sFileFilter, bIncludeSubDir ? SearchOption.AllDirectories : SearchOption.TopDirectoryOnly))
                 {
-                    string sTarget = Path.Combine(sStage, sFile.Substring(sRoot.Length + 1));
+                    string sTarget = Path.Combine(sStage, "files", sFile.Substring(sRoot.Length + 1));
                     Directory.CreateDirectory(Path.GetDirectoryName(sTarget));
                     File.Copy(sFile, sTarget, true);
                 }

@@ -1,3 +1,4 @@
+using System.Configuration;
 using System.Data;
 using System.Data.Common;
 
@@ -23,8 +24,9 @@ namespace SYSAZAFunctions.DB
     }
 
     /// <summary>
-    /// An Access (.mdb) database through the OLE DB provider registered for System.Data.OleDb, so the
-    /// Jet connection string ExamFlow builds is handed on as it is.
+    /// An Access (.mdb) database through the OLE DB provider: System.Data.OleDb, or the provider whose
+    /// invariant name the program's appSettings give as AccessProvider. The Jet connection string
+    /// ExamFlow builds is handed on as it is.
     /// </summary>
     public class AccessDatabase : IDatabase
     {
@@ -34,7 +36,7 @@ namespace SYSAZAFunctions.DB
 
         public void SetConnection()
         {
-            oConnection = DbProviderFactories.GetFactory("System.Data.OleDb").CreateConnection();
+            oConnection = DbProviderFactories.GetFactory(ConfigurationManager.AppSettings["AccessProvider"] ?? "System.Data.OleDb").CreateConnection();
             oConnection.ConnectionString = sConnectionString;
             oConnection.Open();
         }

@@ -86,7 +86,7 @@ namespace NetworkExam.WebAPI
         public static void UploadCheckLogAsync(string sUrl, string sLocalFile, string sRemoteFileName, string sClientVersion)
         {
             using (WebClient client = new WebClient())
-                client.UploadFile(sUrl + "?FileName=" + Q(sRemoteFileName) + "&ClientVersion=" + Q(sClientVersion), "POST", sLocalFile);
+                client.UploadData(sUrl + "?FileName=" + Q(sRemoteFileName) + "&ClientVersion=" + Q(sClientVersion), "POST", System.IO.File.ReadAllBytes(sLocalFile));
         }
 
         public static bool IsLastSCRExisted(string sUrl, UploadANSFilter oFilter) => Post<bool>(sUrl, oFilter);
