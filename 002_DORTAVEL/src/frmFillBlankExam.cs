@@ -1,0 +1,11 @@
+using System.Windows.Forms;
+
+namespace DORTAVEL
+{
+    public class frmFillBlankExam : baseForm
+    {
+        public frmFillBlankExam()
+        {
+        }
+    }
+}

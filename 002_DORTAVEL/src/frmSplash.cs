@@ -1,0 +1,74 @@
+using System;
+using System.Drawing;
+using System.IO;
+using System.Windows.Forms;
+
+namespace DORTAVEL
+{
+    /// <summary>
+    /// The full-screen background shown while the exam client starts: it loads the settings, the
+    /// log, the texts, the exam data and the exam flow, then runs the login and the notice on top
+    /// of itself. OK when both were passed; Cancel when either was cancelled.
+    /// </summary>
+    public class frmSplash : Form
+    {
+        public frmSplash()
+        {
+            FormBorderStyle = FormBorderStyle.None;
+            StartPosition = FormStartPosition.Manual;
+            Bounds = Screen.PrimaryScreen.Bounds;
+            ShowInTaskbar = false;
+            BackColor = Color.White;
+            BackgroundImageLayout = ImageLayout.Stretch;
+            Shown += frmSplash_Shown;
+        }
+
+        /// <summary>Shows an image file as the background; a missing file leaves the background as it is.</summary>
+        private void ShowBackground(string sFile)
+        {
+            if (!File.Exists(sFile)) return;
+            using (FileStream fs = File.OpenRead(sFile))
+                BackgroundImage = Image.FromStream(fs);
+        }
+
+        private void frmSplash_Shown(object sender, EventArgs e)
+        {
+            Refresh();
+            try
+            {
+                // SystemConfig also creates modSystem.myLog.
+                modSystem.myConfig = new SystemConfig();
+                modSystem.myResource = new SystemResource(modSystem.myConfig.sUILanguage);
+                modSystem.examData = new ExamData();
+                modSystem.examFlow = new NetworkExam.ExamFlow(modSystem.myLog);
+                Text = modSystem.myResource.GetString("APPLICATION", "AppName");
+                ShowBackground(modSystem.myConfig.sBackgroundImageFile);
+            }
+            catch (Exception ex)
+            {
+                modSystem.myLog?.WriteLog("frmSplash: fail to start : " + ex.Message);
+                MessageBox.Show(ex.Message, "DORTAVEL", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                Environment.Exit(1);
+            }
+
+            using (frmLogin oLogin = new frmLogin())
+            {
+                oLogin.ChangeBackground += ShowBackground;
+                if (oLogin.ShowDialog(this) != DialogResult.OK)
+                {
+                    DialogResult = DialogResult.Cancel;
+                    return;
+                }
+            }
+            using (frmNotice oNotice = new frmNotice())
+            {
+                if (oNotice.ShowDialog(this) != DialogResult.OK)
+                {
+                    DialogResult = DialogResult.Cancel;
+                    return;
+                }
+            }
+            DialogResult = DialogResult.OK;
+        }
+    }
+}

@@ -1,0 +1,128 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using DortaVelCommon;
+using DortaVelCommon.Interface;
+using DortaVelCommon.Model;
+using NetFwTypeLib;
+
+namespace DORTAVEL
+{
+    /// <summary>What the forms share: the settings, log, texts, examinee, exam data and exam flow, and the outside tools.</summary>
+    static class modSystem
+    {
+        public static SystemConfig myConfig;
+        public static LOG myLog;
+        public static SystemResource myResource;
+        public static Examinee examinee;
+        public static ExamData examData;
+        public static Subject mySubject;
+        public static IExamFlow examFlow;
+        /// <summary>The login's result when it was Constant.LoginResult.ExamNoReset.</summary>
+        public static int mLoginResult;
+        /// <summary>The folder of the standard answers (&lt;base&gt;ANS\).</summary>
+        public static string STDANSFile = "";
+        /// <summary>The skill answer database (&lt;base&gt;TEMP\ANS.MDB).</summary>
+        public static string SkillANSDB = "";
+
+        /// <summary>The statuses reported to the server, as Constant.ClientStatus numbers them.</summary>
+        public enum emClientStatus
+        {
+            Login = Constant.ClientStatus.Login,
+            ViewNotice = Constant.ClientStatus.ViewNotice,
+            Examing = Constant.ClientStatus.Examing,
+            EndSkillExam = Constant.ClientStatus.EndSkillExam,
+            SkillScoring = Constant.ClientStatus.SkillScoring,
+            Finished = Constant.ClientStatus.Finished
+        }
+
+        public static void DeleteFolder(string sPath)
+        {
+            if (Directory.Exists(sPath))
+                Directory.Delete(sPath, true);
+        }
+
+        public static void CopyFolder(string sSource, string sTarget, bool bOverwrite)
+        {
+            Directory.CreateDirectory(sTarget);
+            foreach (string sFile in Directory.GetFiles(sSource))
+                File.Copy(sFile, Path.Combine(sTarget, Path.GetFileName(sFile)), bOverwrite);
+            foreach (string sDir in Directory.GetDirectories(sSource))
+                CopyFolder(sDir, Path.Combine(sTarget, Path.GetFileName(sDir)), bOverwrite);
+        }
+
+        /// <summary>Starts a program, waiting for it to end when bWait.</summary>
+        public static void Cmd(string sFile, string sArguments, bool bWait)
+        {
+            using (Process p = Process.Start(new ProcessStartInfo(sFile, sArguments) { UseShellExecute = false, WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory }))
+            {
+                if (bWait)
+                    p.WaitForExit();
+            }
+        }
+
+        /// <summary>Runs a command line (program, then its arguments) and returns what it printed.</summary>
+        public static string CmdReturn(string sCommandLine)
+        {
+            int i = sCommandLine.IndexOf(' ');
+            var info = new ProcessStartInfo(i < 0 ? sCommandLine : sCommandLine.Substring(0, i), i < 0 ? "" : sCommandLine.Substring(i + 1))
+            {
+                UseShellExecute = false,
+                RedirectStandardOutput = true
+            };
+            using (Process p = Process.Start(info))
+            {
+                string sOutput = p.StandardOutput.ReadToEnd();
+                p.WaitForExit();
+                return sOutput;
+            }
+        }
+
+        /// <summary>Stops every running copy of a program beside this one, by its name without ".exe".</summary>
+        private static void StopProgram(string sName)
+        {
+            foreach (Process p in Process.GetProcessesByName(sName))
+            {
+                try { p.Kill(); p.WaitForExit(5000); }
+                catch (Exception ex) { myLog?.WriteLog("StopProgram(" + sName + ") : " + ex.Message); }
+            }
+        }
+
+        /// <summary>Starts Protect.exe (the lock-down tool) for an item, or stops it.</summary>
+        public static void DoProtect(bool bStart, string sItemName)
+        {
+            if (bStart)
+                Cmd(AppDomain.CurrentDomain.BaseDirectory + "Protect.exe", sItemName, false);
+            else
+                StopProgram("Protect");
+        }
+
+        /// <summary>Starts or stops the security proxy.</summary>
+        public static void SetProxy(bool bStart)
+        {
+            if (bStart)
+                Cmd(AppDomain.CurrentDomain.BaseDirectory + "BELVIFENSecurityProxy.exe", "", false);
+            else
+                StopProgram("BELVIFENSecurityProxy");
+        }
+
+        /// <summary>Turns the firewall of the current profile on or off, so the exam server can pull files.</summary>
+        public static void SetFirewall(bool bEnabled)
+        {
+            INetFwMgr oManager = (INetFwMgr)Microsoft.VisualBasic.Interaction.CreateObject("HNetCfg.FwMgr");
+            oManager.LocalPolicy.CurrentProfile.FirewallEnabled = bEnabled;
+        }
+
+        /// <summary>Runs the PAC tool, which decrypts (/DECRYPT) or encrypts (/ENCRYPT) PAC.txt in the working folder.</summary>
+        public static void DoCSFSRTools(string sArgument)
+        {
+            Cmd(AppDomain.CurrentDomain.BaseDirectory + "CSFSRTools.exe", sArgument, true);
+        }
+
+        /// <summary>Frees a folder the screen saver or another program locked, through proExamCheck /unlock.</summary>
+        public static void UnlockFolder(string sPath)
+        {
+            Cmd(AppDomain.CurrentDomain.BaseDirectory + "proExamCheck.exe", "/unlock \"" + sPath + "\"", true);
+        }
+    }
+}
