@@ -31,16 +31,22 @@ namespace DORTAVEL
                 BackgroundImage = Image.FromStream(fs);
         }
 
+        /// <summary>The start-up nothing else does: settings (and with them the log), texts, exam data and exam flow.</summary>
+        public static void Initialize()
+        {
+            // SystemConfig also creates modSystem.myLog.
+            modSystem.myConfig = new SystemConfig();
+            modSystem.myResource = new SystemResource(modSystem.myConfig.sUILanguage);
+            modSystem.examData = new ExamData();
+            modSystem.examFlow = new NetworkExam.ExamFlow(modSystem.myLog);
+        }
+
         private void frmSplash_Shown(object sender, EventArgs e)
         {
             Refresh();
             try
             {
-                // SystemConfig also creates modSystem.myLog.
-                modSystem.myConfig = new SystemConfig();
-                modSystem.myResource = new SystemResource(modSystem.myConfig.sUILanguage);
-                modSystem.examData = new ExamData();
-                modSystem.examFlow = new NetworkExam.ExamFlow(modSystem.myLog);
+                Initialize();
                 Text = modSystem.myResource.GetString("APPLICATION", "AppName");
                 ShowBackground(modSystem.myConfig.sBackgroundImageFile);
             }
