@@ -126,9 +126,15 @@ namespace DortaVelCommon
         }
         #endregion
 
-        /// <summary>The first IPv4 address the machine's own name resolves to.</summary>
+        /// <summary>
+        /// The address the exam server reaches this client at: [ExamClient] LocalIP of the program's
+        /// own DortaVel.ini when it is set, else the first IPv4 address the machine's name resolves to.
+        /// </summary>
         public static string GetLocalIP()
         {
+            string sSetting = GetExamSetting("ExamClient", "LocalIP", "");
+            if (sSetting != "")
+                return sSetting;
             IPAddress ip = Dns.GetHostAddresses(Dns.GetHostName()).FirstOrDefault(a => a.AddressFamily == AddressFamily.InterNetwork);
             return (ip ?? IPAddress.Loopback).ToString();
         }

@@ -562,14 +562,14 @@ namespace DORTAVEL
             timer1.Enabled = true;
         }
         /// <summary>
-        /// Downloads a new DORTAVEL.ini into a temporary file. If one arrives, it swaps it in,
+        /// Downloads a new DortaVel.ini into a temporary file. If one arrives, it swaps it in,
         /// keeping the old file with a date suffix, then reloads the config and restarts the exam
         /// service. Returns true only when all of that succeeds. It runs on a worker thread.
         /// </summary>
         private bool UpdateSetting()
         {
             bool bResult = false;
-            string sNEW = AppDomain.CurrentDomain.BaseDirectory + "DORTAVEL.initmp";
+            string sNEW = AppDomain.CurrentDomain.BaseDirectory + "DortaVel.initmp";
             // A leftover temp file is removed first, so its existence after the download means
             // this download produced it.
             if (File.Exists(sNEW))
@@ -581,8 +581,8 @@ namespace DORTAVEL
 
             if (File.Exists(sNEW))
             {
-                string sOLD = AppDomain.CurrentDomain.BaseDirectory + "DORTAVEL.INI." + DateTime.Now.ToString("yyyyMMdd");
-                string sINI = AppDomain.CurrentDomain.BaseDirectory + "DORTAVEL.ini";
+                string sOLD = AppDomain.CurrentDomain.BaseDirectory + "DortaVel.ini." + DateTime.Now.ToString("yyyyMMdd");
+                string sINI = AppDomain.CurrentDomain.BaseDirectory + "DortaVel.ini";
 
                 modSystem.myLog.WriteLog("Ready to Update DORTAVEL.INI");
                 // Only one backup is kept per day. A second update on the same day overwrites the

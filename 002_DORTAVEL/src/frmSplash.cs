@@ -31,11 +31,20 @@ namespace DORTAVEL
                 BackgroundImage = Image.FromStream(fs);
         }
 
-        /// <summary>The start-up nothing else does: settings (and with them the log), texts, exam data and exam flow.</summary>
+        /// <summary>
+        /// The start-up nothing else does: settings (and with them the log), the environment check
+        /// when CheckEnvironment=YES (proExamCheck /getlog writes the Environ.log the login uploads),
+        /// texts, exam data and exam flow.
+        /// </summary>
         public static void Initialize()
         {
             // SystemConfig also creates modSystem.myLog.
             modSystem.myConfig = new SystemConfig();
+            if (modSystem.myConfig.bCheckEnvironment)
+            {
+                modSystem.myLog.WriteLog("frmSplash: run proExamCheck.exe /getlog");
+                modSystem.Cmd(AppDomain.CurrentDomain.BaseDirectory + "proExamCheck.exe", "/getlog", true);
+            }
             modSystem.myResource = new SystemResource(modSystem.myConfig.sUILanguage);
             modSystem.examData = new ExamData();
             modSystem.examFlow = new NetworkExam.ExamFlow(modSystem.myLog);

@@ -1,10 +1,11 @@
 using System;
 using System.Diagnostics;
 using System.IO;
+using System.Linq;
 using DortaVelCommon;
 using DortaVelCommon.Interface;
 using DortaVelCommon.Model;
-using NetFwTypeLib;
+using Microsoft.VisualBasic;
 
 namespace DORTAVEL
 {
@@ -78,13 +79,32 @@ namespace DORTAVEL
             }
         }
 
-        /// <summary>Stops every running copy of a program beside this one, by its name without ".exe".</summary>
+        /// <summary>
+        /// Stops every running copy of a program, by its name without ".exe". Under Mono a managed
+        /// program runs as "mono", so there its command line is read for the program's file.
+        /// </summary>
         private static void StopProgram(string sName)
         {
-            foreach (Process p in Process.GetProcessesByName(sName))
+            foreach (Process p in Process.GetProcesses().Where(p => IsProgram(p, sName)))
             {
                 try { p.Kill(); p.WaitForExit(5000); }
                 catch (Exception ex) { myLog?.WriteLog("StopProgram(" + sName + ") : " + ex.Message); }
+            }
+        }
+
+        private static bool IsProgram(Process p, string sName)
+        {
+            try
+            {
+                if (p.ProcessName.Equals(sName, StringComparison.OrdinalIgnoreCase))
+                    return true;
+                string sCmdLine = "/proc/" + p.Id + "/cmdline";
+                return File.Exists(sCmdLine) && File.ReadAllText(sCmdLine).Split('\0').Skip(1).Take(1)
+                    .Any(a => Path.GetFileName(a.Replace('\\', '/')).Equals(sName + ".exe", StringComparison.OrdinalIgnoreCase));
+            }
+            catch (Exception)
+            {
+                return false;
             }
         }
 
@@ -106,11 +126,16 @@ namespace DORTAVEL
                 StopProgram("BELVIFENSecurityProxy");
         }
 
-        /// <summary>Turns the firewall of the current profile on or off, so the exam server can pull files.</summary>
+        /// <summary>
+        /// Turns the firewall of the current profile (INetFwMgr.LocalPolicy.CurrentProfile) on or off,
+        /// so the exam server can pull files. Bound late: Mono does not take a class of another
+        /// assembly as the embedded NetFwTypeLib interfaces.
+        /// </summary>
         public static void SetFirewall(bool bEnabled)
         {
-            INetFwMgr oManager = (INetFwMgr)Microsoft.VisualBasic.Interaction.CreateObject("HNetCfg.FwMgr");
-            oManager.LocalPolicy.CurrentProfile.FirewallEnabled = bEnabled;
+            object oManager = Interaction.CreateObject("HNetCfg.FwMgr");
+            object oProfile = Interaction.CallByName(Interaction.CallByName(oManager, "LocalPolicy", CallType.Get), "CurrentProfile", CallType.Get);
+            Interaction.CallByName(oProfile, "FirewallEnabled", CallType.Let, bEnabled);
         }
 
         /// <summary>Runs the PAC tool, which decrypts (/DECRYPT) or encrypts (/ENCRYPT) PAC.txt in the working folder.</summary>

@@ -1,0 +1,14 @@
+#!/usr/bin/env bash
+# Starts the exam client as an examinee sits down, with the stand-ins it needs: installs the
+# DortaVelService stand-in where DortaVel.ini's ExamServicePath says (/opt/CSF/DortaVelService/),
+# starts the exam server stand-in with its sample data on 127.0.0.1:8080 (store: /tmp/examstore),
+# then DORTAVEL from its build folder; once DORTAVEL has written the service's settings, the
+# service is started through the sc.exe stand-in. Run after `dotnet build ExamSystem.sln`.
+set -e
+root=$(cd "$(dirname "$0")/.." && pwd)
+mkdir -p /opt/CSF/DortaVelService
+cp "$root"/stubs/DortaVelService/bin/Debug/net48/DortaVelService.exe* /opt/CSF/DortaVelService/
+pgrep -f "ExamServer.exe" >/dev/null || (mono "$root/stubs/ExamServer/bin/Debug/net48/ExamServer.exe" --store /tmp/examstore > /tmp/examserver.log 2>&1 &)
+cd "$root/002_DORTAVEL/src/bin/Debug/net48"
+(sleep 8; mono sc.exe query DortaVelService | grep -q RUNNING || mono sc.exe start DortaVelService) &
+MONO_IOMAP=all exec mono DORTAVEL.exe
