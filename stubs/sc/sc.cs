@@ -15,15 +15,25 @@ static class sc
         if (args.Length != 2) { Console.WriteLine("usage: sc.exe query|start|stop <service>"); return 1; }
         string name = args[1];
         string pidFile = Path.Combine(Path.GetDirectoryName(typeof(sc).Assembly.Location.Replace('\\', '/')), name + ".pid");
-        Process running = Running(pidFile);
+        Process running = Running(pidFile, ConfigurationManager.AppSettings[name]);
         switch (args[0].ToLower())
         {
             case "start":
                 if (running != null) { Console.WriteLine("[SC] StartService FAILED 1056: already running."); return 1056; }
                 string exe = ConfigurationManager.AppSettings[name];
                 if (exe == null || !File.Exists(exe)) { Console.WriteLine("[SC] OpenService FAILED 1060: no such service."); return 1060; }
-                var p = Process.Start(new ProcessStartInfo("mono", "\"" + exe + "\"") { UseShellExecute = false, WorkingDirectory = Path.GetDirectoryName(exe) });
-                File.WriteAllText(pidFile, p.Id.ToString());
+                // In the background with its own output file, so the caller reading sc's output is not kept waiting.
+                var sh = new ProcessStartInfo("/bin/sh", "-c 'mono \"$0\" >> \"$0.log\" 2>&1 & echo $!' '" + exe + "'")
+                {
+                    UseShellExecute = false,
+                    RedirectStandardOutput = true,
+                    WorkingDirectory = Path.GetDirectoryName(exe)
+                };
+                using (var p = Process.Start(sh))
+                {
+                    File.WriteAllText(pidFile, p.StandardOutput.ReadLine());
+                    p.WaitForExit();
+                }
                 Console.WriteLine("SERVICE_NAME: " + name + "\n        STATE              : 2  START_PENDING");
                 return 0;
             case "stop":
@@ -39,12 +49,14 @@ static class sc
         }
     }
 
-    static Process Running(string pidFile)
+    /// <summary>The service's process, when the recorded id is still a running copy of its program.</summary>
+    static Process Running(string pidFile, string exe)
     {
         try
         {
-            var p = Process.GetProcessById(int.Parse(File.ReadAllText(pidFile)));
-            return p.HasExited ? null : p;
+            int pid = int.Parse(File.ReadAllText(pidFile));
+            var p = Process.GetProcessById(pid);
+            return p.HasExited || !File.ReadAllText("/proc/" + pid + "/cmdline").Contains(exe) ? null : p;
         }
         catch (Exception) { return null; }
     }
