@@ -216,13 +216,14 @@ namespace DORTAVEL {
                     }
                     // ANS.BAK always sits at the root of the drive that holds FileRouteAdd, e.g.
                     // "D:\Exam\X" gives "D:\ANS.BAK". The FileRouteAdd != "" test must come first,
-                    // because Substring(0, 1) throws on an empty string.
-                    if (modSystem.examinee.FileRouteAdd != "" && Directory.Exists(modSystem.examinee.FileRouteAdd.Substring(0, 1) + ":\\ANS.BAK")) {
+                    // because Substring(0, 1) throws on an empty string. It is kept when the
+                    // examinee chose to restore from it.
+                    if (!bFromANSBAK && modSystem.examinee.FileRouteAdd != "" && Directory.Exists(modSystem.examinee.FileRouteAdd.Substring(0, 1) + ":\\ANS.BAK")) {
                         if (folderList == null)
                             folderList = new List<String>();
                         folderList.Add(modSystem.examinee.FileRouteAdd.Substring(0, 1) + ":\\ANS.BAK");
                     }
-                    if (modSystem.examinee.FileRouteAdd != "" && Directory.Exists(modSystem.examinee.FileRouteAdd.Substring(0, 1) + ":\\ANS.BAK"))
+                    if (!bFromANSBAK && modSystem.examinee.FileRouteAdd != "" && Directory.Exists(modSystem.examinee.FileRouteAdd.Substring(0, 1) + ":\\ANS.BAK"))
                         modSystem.DeleteFolder(modSystem.examinee.FileRouteAdd.Substring(0, 1) + ":\\ANS.BAK");
                     modSystem.examFlow.DeleteLocalANSFiles(fileList, folderList);
                 }

@@ -317,9 +317,7 @@ namespace DORTAVEL
                     // When the answer folder is missing, the root of its drive is opened instead.
                     sFilePath = System.IO.Path.GetPathRoot(sFilePath);
                 }
-                System.Diagnostics.Process Process = new System.Diagnostics.Process();
-                Process.StartInfo.FileName = sFilePath;
-                Process.Start();
+                System.Diagnostics.Process.Start("explorer.exe", "\"" + sFilePath + "\"");
             }
             catch (System.Exception eFile)
             {
@@ -391,7 +389,7 @@ namespace DORTAVEL
                     }
                 }
                 if(sOpenURL == "") sOpenURL = sAppInventorURL;
-                System.Diagnostics.Process.Start(sOpenURL);
+                System.Diagnostics.Process.Start("explorer.exe", "\"" + sOpenURL + "\"");
             }
             catch (System.Exception eFile)
             {

@@ -915,8 +915,13 @@ namespace NetworkExam
             }
         }
 
+        /// <summary>
+        /// Removes an earlier sitting's local answer files and folders before the exam files are
+        /// loaded again, as DeleteLocalTempFiles does.
+        /// </summary>
         public void DeleteLocalANSFiles(List<string> lstFile, List<string> lstDirectory)
         {
+            DeleteLocalTempFiles(lstFile, lstDirectory);
         }
 
         public string GetLocalExamImageFolder()

@@ -7,6 +7,7 @@
 //   data/images/       the course images, packed as 7z on request
 //   data/CSFSEL.json, CSFAP.json       course and fill-in questions
 //   data/update/, data/DortaVel.ini    a client update and newer settings, when present
+//   CodeJudge?ExamPlaceNo=&PaperNo=&PersonalID=&ExamDate=&TBLList=   the online code judge's page
 //   store/SCRCenter/<ExamNo>/...       answer archives and DAT files, served back on a restore
 //   store/<Route>/...                  every other upload; store/status.log, the status reports
 // Pull routes (a filter with SourcePath) fetch that URL from the client's file service.
@@ -234,6 +235,10 @@ public class ExamServer
                 var p = Body<UploadANSFilter>(body);
                 Save(UploadPath(key, p), Pull(p.SourcePath));
                 return new byte[0];
+            case "codejudge":
+                // The online code judge's page for one examinee and paper.
+                return Encoding.UTF8.GetBytes("<html><body><h1>Code judge</h1><p>Exam place " + q["ExamPlaceNo"] + ", paper " + q["PaperNo"]
+                    + ", examinee " + q["PersonalID"] + ", date " + q["ExamDate"] + "</p><p>Tables: " + q["TBLList"] + "</p></body></html>");
             case "haveupdatefile": return Json(Server.HaveUpdateFile && Directory.Exists(DataFile("update")));
             case "getupdatezipfile": return Packed(DataFile("update"));
             case "filesupdated":

@@ -44,14 +44,34 @@ namespace CsTests
             }
         }
 
+        /// <summary>Hands a value to the test bodies in the client domain (AppDomain.GetData there).</summary>
+        public static void Set(string name, object value)
+        {
+            Run(() => { });
+            domain.SetData(name, value);
+        }
+
+        /// <summary>In the client domain: the start-up, then the examinee logged in through frmLogin.</summary>
+        public static void LogIn(string sLoginID)
+        {
+            frmSplashInitialize();
+            var login = new DORTAVEL.frmLogin();
+            login.Show();
+            Field<System.Windows.Forms.TextBox>(login, "txtLoginID").Text = sLoginID;
+            Handler(login, "btnOK_Click");
+            login.Dispose();
+        }
+
+        static void frmSplashInitialize() => DORTAVEL.frmSplash.Initialize();
+
         /// <summary>In the client domain: puts back the shipped DortaVel.ini with MainURL on the tests' server and the given changes ("section/key=value").</summary>
         public static void PrepareIni(params string[] changes)
         {
             string ini = AppDomain.CurrentDomain.BaseDirectory + "DortaVel.ini";
-            if (!File.Exists(ini + ".orig")) File.Copy(ini, ini + ".orig");
             string plain = Path.GetTempFileName();
-            File.WriteAllText(plain, Common.StringDecrypt(File.ReadAllText(ini + ".orig")));
+            File.WriteAllText(plain, Common.StringDecrypt(File.ReadAllText(ini + ".shipped")));
             Common.SetExamSetting("WebAPI", "MainURL", ServerFixture.Url, plain);
+            Common.SetExamSetting("SkillScoreOnline1", "ScoreOnlinePath", ServerFixture.Url + "api/CodeJudge", plain);
             foreach (string change in changes)
             {
                 string[] parts = change.Split(new[] { '/', '=' }, 3);
@@ -59,6 +79,45 @@ namespace CsTests
             }
             File.WriteAllText(ini, Common.StringEncrypt(File.ReadAllText(plain)));
             File.Delete(plain);
+        }
+
+        /// <summary>
+        /// In the client domain: answers every message box (and closes every form of the given
+        /// types) that opens until disposed, as a user would; Seen holds the messages.
+        /// </summary>
+        public sealed class Dialogs : IDisposable
+        {
+            public readonly System.Collections.Generic.List<string> Seen = new System.Collections.Generic.List<string>();
+            readonly System.Threading.Timer timer;
+
+            public Dialogs(System.Windows.Forms.DialogResult answer, params Type[] closeForms)
+            {
+                timer = new System.Threading.Timer(_ =>
+                {
+                    foreach (System.Windows.Forms.Form f in System.Linq.Enumerable.ToList(System.Linq.Enumerable.Cast<System.Windows.Forms.Form>(System.Windows.Forms.Application.OpenForms)))
+                    {
+                        bool box = f.GetType().Name == "MessageBoxForm";
+                        if (!box && Array.IndexOf(closeForms, f.GetType()) < 0) continue;
+                        if (box)
+                            lock (Seen) Seen.Add((string)f.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(f));
+                        f.BeginInvoke((System.Windows.Forms.MethodInvoker)(() => f.DialogResult = box ? answer : System.Windows.Forms.DialogResult.OK));
+                    }
+                }, null, 300, 300);
+            }
+
+            public void Dispose() => timer.Dispose();
+        }
+
+        /// <summary>Lets the forms work (timers, background workers) until the condition holds or the time is up.</summary>
+        public static bool PumpUntil(Func<bool> condition, int seconds = 30)
+        {
+            DateTime end = DateTime.Now.AddSeconds(seconds);
+            while (!condition() && DateTime.Now < end)
+            {
+                System.Windows.Forms.Application.DoEvents();
+                System.Threading.Thread.Sleep(20);
+            }
+            return condition();
         }
 
         /// <summary>A private field of a form, such as a control the designer made.</summary>

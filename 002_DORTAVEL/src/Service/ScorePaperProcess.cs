@@ -883,7 +883,7 @@ namespace DORTAVEL.Service
         {
             if (System.IO.Directory.Exists(sTargetFolder))
             {
-                System.Diagnostics.Process.Start(sTargetFolder);
+                System.Diagnostics.Process.Start("explorer.exe", "\"" + sTargetFolder + "\"");
             }
         }
 
