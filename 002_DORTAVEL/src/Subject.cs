@@ -1,4 +1,6 @@
 using System;
+using System.IO;
+using System.Windows.Forms;
 using System.Linq;
 using DortaVelCommon;
 using DortaVelCommon.Model;
@@ -52,10 +54,32 @@ namespace DORTAVEL
         /// <summary>sScoreFiles as a list.</summary>
         public string[] ScoreFile => (sScoreFiles ?? "").Split(new[] { '|' }, StringSplitOptions.RemoveEmptyEntries).Select(s => s.Trim()).ToArray();
 
-        /// <summary>Scores the skill answers (comes with the scoring work).</summary>
+        /// <summary>
+        /// Scores the skill answers: runs the scorer of [SkillAutoScore&lt;i&gt;] (sScoreEXE, with the
+        /// folder code sScoreDirName) once for each question, on the answer folder against the
+        /// standard answers, with the question's full score from SKILLDIS ("full,1,s1,2,s2,...").
+        /// The scorer writes T3OASCORE.LOG, the score files and the OAANS rows of TEMP\ANS.MDB.
+        /// frmProgress's scoring page shows the questions done.
+        /// </summary>
         public void AutoScore(Examinee oExaminee, string sSTDANSFolder)
         {
-            throw new NotImplementedException("AutoScore");
+            string sScorer = Path.IsPathRooted(sScoreEXE) ? sScoreEXE : AppDomain.CurrentDomain.BaseDirectory + sScoreEXE;
+            string[] sSkillDis = (oExaminee.SKILLDIS ?? "").Split(',');
+            using (frmProgress oProgress = new frmProgress(2, false))
+            {
+                oProgress.Show();
+                oProgress.ProgressMax = oExaminee.SKILLNUM;
+                for (int i = 1; i <= oExaminee.SKILLNUM; i++)
+                {
+                    string[] sArguments = { sScoreDirName, oExaminee.FileRouteAdd.TrimEnd('\\', '/'), sSTDANSFolder.TrimEnd('\\', '/'), i.ToString(),
+                        sSkillDis.Length > i * 2 ? sSkillDis[i * 2] : "0", oExaminee.ID_ENC, oExaminee.EXAMNO };
+                    modSystem.myLog.WriteLog("AutoScore : " + sScorer + " " + string.Join(" ", sArguments));
+                    modSystem.Cmd(sScorer, "\"" + string.Join("\" \"", sArguments) + "\"", true);
+                    oProgress.ProgressValue = i;
+                    Application.DoEvents();
+                }
+                oProgress.Close();
+            }
         }
     }
 }

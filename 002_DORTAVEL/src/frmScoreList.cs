@@ -343,7 +343,7 @@ namespace DORTAVEL
                     txtAutoScore.Height = panelFillBlank.Height - txtAutoScore.Top - 1;
                     txtAutoScore.Visible = true;
 
-                    // When the practical part is auto-scored, panelFillBlank shows the score.txt
+                    // When the practical part is auto-scored, panelFillBlank shows the Score.txt
                     // text box instead of the grid.
                     dgvFillBlank.Visible = false;
 
@@ -494,13 +494,13 @@ namespace DORTAVEL
                     labFillBlankScore.Text = string.Format(modSystem.myResource.GetString("FORM_ScoreList", "LAB_SkillScore"), modSystem.myConfig.sSkillString, "");
                     labFillBlankQCount.Text = string.Format(modSystem.myResource.GetString("FORM_ScoreList", "LAB_FillBlankQCount"), (modSystem.examData.Skillscores.GetUpperBound(0) + 1).ToString());
 
-                    // score.txt is read with the system default ANSI code page. A missing or
+                    // Score.txt is read with the system default ANSI code page. A missing or
                     // unreadable file leaves the designer text in place.
-                    if (File.Exists(Path.Combine(modSystem.examinee.FileRouteAdd, "score.txt")))
+                    if (File.Exists(Path.Combine(modSystem.examinee.FileRouteAdd, "Score.txt")))
                     {
                         try
                         {
-                            txtAutoScore.Text = File.ReadAllText(Path.Combine(modSystem.examinee.FileRouteAdd, "score.txt"), Encoding.Default);
+                            txtAutoScore.Text = File.ReadAllText(Path.Combine(modSystem.examinee.FileRouteAdd, "Score.txt"), Encoding.Default);
                             txtAutoScore.SelectionStart = 0;
                         }
                         catch { }

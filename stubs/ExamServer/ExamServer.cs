@@ -249,12 +249,13 @@ public class ExamServer
         throw new FileNotFoundException("no route " + route);
     }
 
-    /// <summary>The newest answer archive (&lt;ID&gt;_HHmm.7z) in an examinee's SCRCenter folder, or null.</summary>
+    /// <summary>The newest answer archive (&lt;ID&gt;.7z or &lt;ID&gt;_HHmm.7z) in an examinee's SCRCenter folder, or null.</summary>
     static string LastAnswerArchive(string folder)
     {
         if (!Directory.Exists(folder)) return null;
         string id = Path.GetFileName(folder);
-        return Directory.GetFiles(folder, id + "_*.7z").OrderBy(File.GetLastWriteTimeUtc).LastOrDefault();
+        return Directory.GetFiles(folder, id + "*.7z").Where(f => Path.GetFileName(f) == id + ".7z" || Path.GetFileName(f).StartsWith(id + "_"))
+            .OrderBy(File.GetLastWriteTimeUtc).LastOrDefault();
     }
 
     /// <summary>Adds uploaded records to a JSON list in the store.</summary>

@@ -89,6 +89,10 @@ namespace CsTests
         {
             public readonly System.Collections.Generic.List<string> Seen = new System.Collections.Generic.List<string>();
             readonly System.Threading.Timer timer;
+            readonly System.Collections.Generic.HashSet<System.Windows.Forms.Form> handled = new System.Collections.Generic.HashSet<System.Windows.Forms.Form>();
+
+            /// <summary>Run with each message before it is answered.</summary>
+            public Action<string> OnMessage;
 
             public Dialogs(System.Windows.Forms.DialogResult answer, params Type[] closeForms)
             {
@@ -99,7 +103,13 @@ namespace CsTests
                         bool box = f.GetType().Name == "MessageBoxForm";
                         if (!box && Array.IndexOf(closeForms, f.GetType()) < 0) continue;
                         if (box)
-                            lock (Seen) Seen.Add((string)f.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(f));
+                        {
+                            string text = (string)f.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(f);
+                            lock (handled)
+                                if (!handled.Add(f)) continue;
+                            lock (Seen) Seen.Add(text);
+                            OnMessage?.Invoke(text);
+                        }
                         f.BeginInvoke((System.Windows.Forms.MethodInvoker)(() => f.DialogResult = box ? answer : System.Windows.Forms.DialogResult.OK));
                     }
                 }, null, 300, 300);

@@ -104,6 +104,7 @@ namespace CsTests
         }
 
         [Fact]
+        // The online exam opens by itself when the toolbar is shown.
         public void TheToolbarOpensThePaperTheFolderTheJudgeAndTheOnlineExam() => Run(Toolbar);
 
         static void Toolbar()
@@ -117,14 +118,13 @@ namespace CsTests
             exam.Show();
             Handler(exam, "tsbViewPaper_Click");
             Handler(exam, "tsbOpenANSFolder_Click");
-            Handler(exam, "tsbAppInventor_Click");
             Handler(exam, "tsbCodeJudge_Click");
             var judge = Application.OpenForms.OfType<frmScoreOnline>().Single();
             Assert.True(PumpUntil(() => judge.Controls[0].Text != ""));
             Assert.Contains("examinee A123456789", judge.Controls[0].Text);
             Assert.Contains("Tables: WDA01|WDA02|WDA03|WDA04|WDA05", judge.Controls[0].Text);
             judge.Close();
-            Assert.True(PumpUntil(() => File.ReadAllLines(opened).Length == 3, 10));
+            Assert.True(PumpUntil(() => File.ReadAllLines(opened).Length == 3, 10), "opened: " + string.Join(" | ", File.ReadAllLines(opened)));
             string[] lines = File.ReadAllLines(opened);
             Assert.Contains("file:///" + modSystem.examData.ExamPaperFile, lines);
             Assert.Contains(modSystem.examinee.FileRouteAdd, lines);
