@@ -231,7 +231,7 @@ namespace DORTAVEL.Service
             try
             {
                 //取得 QR code 影像
-                string sImagePath = System.AppDomain.CurrentDomain.BaseDirectory + @"\qrcode" + sID + ".bmp";
+                string sImagePath = System.IO.Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, "qrcode" + sID + ".bmp");
                 //刪除已存在的檔案
                 if (System.IO.File.Exists(sImagePath))
                 {

@@ -1,0 +1,111 @@
+using System;
+using System.Drawing;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using DortaVelCommon.Model;
+using DORTAVEL;
+using DORTAVEL.Service;
+using Xunit;
+using static CsTests.ClientDomain;
+
+namespace CsTests
+{
+    public class EndTests : IClassFixture<ServerFixture>
+    {
+        public EndTests(ServerFixture fixture) { }
+
+        /// <summary>A sitting of A123456789 (MODEL 21): the course answers given, 20 points for skill question 1.</summary>
+        static void Sit(params string[] courseAnswers)
+        {
+            if (Directory.Exists("/:/ANS.BAK/")) Directory.Delete("/:/ANS.BAK/", true);
+            PrepareIni();
+            LogIn("A123456789");
+            var notice = new frmNotice();
+            using (new Dialogs(DialogResult.Yes))
+            {
+                notice.Show();
+                Assert.True(PumpUntil(() => Field<Button>(notice, "btnOK").Enabled));
+            }
+            notice.Dispose();
+            modSystem.examinee.COURSEDIS = "100,20,5";
+            modSystem.examData.ListCSFSELTest = modSystem.examData.GetCSFSELTest(modSystem.examFlow.GetCSFSELData(modSystem.myConfig.sGetCSFSEL, new DortaVelCommon.Filter.ExamDataFilter()), null, null);
+            for (int i = 0; i < 5; i++) modSystem.examData.ListCSFSELTest[i].ExamineeAnswer = courseAnswers[i];
+            modSystem.examData.Skillscores = new[,] { { "1", "20" }, { "2", "0" }, { "3", "0" }, { "4", "0" }, { "5", "0" } };
+        }
+
+        [Fact]
+        public void TheEndScreenShowsThePassedOrFailedTotal() => Run(EndTotal);
+
+        static void EndTotal()
+        {
+            Sit("2", "3", "4", "1", "");   // 4 right: 80 + 20
+            Assert.Equal("測驗結束。總分：100（合格）", Field<Label>(new frmEnd(false), "labMessage").Text);
+            Sit("2", "1", "", "", "");     // 1 right, 1 wrong: 15 + 20
+            Assert.Equal("測驗結束，但作答檔案上傳失敗。總分：35（不合格）", Field<Label>(new frmEnd(true), "labMessage").Text);
+        }
+
+        [Fact]
+        public void TheScoreListShowsEachAnswerAsALetter() => Run(ScoreList);
+
+        static void ScoreList()
+        {
+            Sit("2", "1", "", "1", "4");
+            var frmMain = new frmMainFlow();
+            frmMain.GetType().GetMethod("DoCourseScoring", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(frmMain, null);
+            var list = new frmScoreList(false);
+            list.Show();
+            var rows = Field<DataGridView>(list, "dgvCourse").Rows.Cast<DataGridViewRow>()
+                .Select(r => string.Join(",", r.Cells.Cast<DataGridViewCell>().Select(c => Convert.ToString(c.Value)))).ToArray();
+            Assert.Equal(new[] { "001,B,B,20,0", "002,A,C,0,5", "003,,D,0,0", "004,A,A,20,0", "005,D,B,0,5" }, rows);
+            list.Hide();
+        }
+
+        [Fact]
+        public void TheScoreReportCarriesTheSittingsFieldsAndQRCode() => Run(Report);
+
+        static void Report()
+        {
+            Sit("2", "1", "", "1", "4");
+            string resource = AppDomain.CurrentDomain.BaseDirectory + "Resource/zh-tw/";
+            var report = (ScoreReport)typeof(ScorePaperProcess).GetMethod("GetScoreReport", BindingFlags.NonPublic | BindingFlags.Static)
+                .Invoke(null, new object[] { modSystem.examinee, resource, false });
+            Assert.Equal("王小明", report.ExamineeName);
+            Assert.Equal(new[] { "2", "2", "1" }, new[] { report.CourseGotNum, report.CourseLostNum, report.CourseNoneNum });
+            Assert.Equal("20", report.Skill1Got);
+            Assert.Equal("總分：50（不合格）", report.TotalScore);
+            using (var qr = new Bitmap(report.QRCodeFile))
+                Assert.Equal("A123456789_1151215_A01_2_1__1_4", new ZXing.BarcodeReader().Decode(qr).Text);
+
+            string folder = Path.Combine(Path.GetTempPath(), "report." + Guid.NewGuid().ToString("N")) + "/";
+            Directory.CreateDirectory(folder);
+            var files = ScorePaperProcess.Generate(folder, resource, modSystem.examinee, false, false);
+            Assert.Equal(new[] { folder + "A123456789成績單.PDF", folder + "A123456789簽收單.PDF" }, files);
+            Assert.All(files, f => Assert.StartsWith("%PDF", File.ReadAllText(f)));
+
+            string spool = Path.Combine(Path.GetTempPath(), "spool." + Guid.NewGuid().ToString("N"));
+            Environment.SetEnvironmentVariable("PRINTER_SPOOL", spool);
+            Environment.SetEnvironmentVariable("PATH", AppDomain.CurrentDomain.BaseDirectory + "opener:" + Environment.GetEnvironmentVariable("PATH"));
+            ScorePaperProcess.Print(resource, modSystem.examinee, false, false);
+            Assert.Equal(new[] { "21_Check_autoscore", "21_Score_autoscore" }, Directory.GetFiles(spool).Select(f => Path.GetFileNameWithoutExtension(f).Split(new[] { '_' }, 3)[2]).OrderBy(n => n));
+        }
+
+        [Fact]
+        public void ClosingTheEndScreenCleansUpTheExamFiles() => Run(CleanUp);
+
+        static void CleanUp()
+        {
+            Sit("2", "3", "4", "1", "");
+            Directory.CreateDirectory("/:/ANS.BAK/WDA01");
+            string paper = modSystem.examData.ExamPaperFile, images = modSystem.examData.ExamImageFolder, answers = modSystem.examinee.FileRouteAdd;
+            Assert.True(File.Exists(paper) && Directory.Exists(images) && Directory.Exists(answers));
+            var end = new frmEnd(false);
+            end.GetType().GetMethod("frmEnd_FormClosing", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(end, new object[] { null, new FormClosingEventArgs(CloseReason.UserClosing, false) });
+            Assert.False(File.Exists(paper));
+            Assert.False(Directory.Exists(images));
+            Assert.False(Directory.Exists(answers));
+            Assert.False(Directory.Exists("/:/ANS.BAK"));
+        }
+    }
+}
