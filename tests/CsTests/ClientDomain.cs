@@ -64,6 +64,30 @@ namespace CsTests
 
         static void frmSplashInitialize() => DORTAVEL.frmSplash.Initialize();
 
+        /// <summary>
+        /// In the client domain: with the settings given, logs in A123456789 and runs the notice
+        /// until its Start button is enabled, answering its questions as given.
+        /// </summary>
+        public static DORTAVEL.frmNotice LoadNotice(System.Windows.Forms.DialogResult answer, params string[] settings)
+        {
+            PrepareIni(settings);
+            LogIn("A123456789");
+            var notice = new DORTAVEL.frmNotice();
+            using (new Dialogs(answer))
+            {
+                notice.Show();
+                Xunit.Assert.True(PumpUntil(() => Field<System.Windows.Forms.Button>(notice, "btnOK").Enabled));
+            }
+            return notice;
+        }
+
+        /// <summary>In the client domain: a fresh sitting (no local backup to restore), with the settings given.</summary>
+        public static void Sit(params string[] settings)
+        {
+            if (Directory.Exists("/:/ANS.BAK/")) Directory.Delete("/:/ANS.BAK/", true);
+            LoadNotice(System.Windows.Forms.DialogResult.Yes, settings).Dispose();
+        }
+
         /// <summary>In the client domain: puts back the shipped DortaVel.ini with MainURL on the tests' server and the given changes ("section/key=value").</summary>
         public static void PrepareIni(params string[] changes)
         {

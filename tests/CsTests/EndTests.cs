@@ -17,18 +17,9 @@ namespace CsTests
         public EndTests(ServerFixture fixture) { }
 
         /// <summary>A sitting of A123456789 (MODEL 21): the course answers given, 20 points for skill question 1.</summary>
-        static void Sit(params string[] courseAnswers)
+        static void Sitting(params string[] courseAnswers)
         {
-            if (Directory.Exists("/:/ANS.BAK/")) Directory.Delete("/:/ANS.BAK/", true);
-            PrepareIni();
-            LogIn("A123456789");
-            var notice = new frmNotice();
-            using (new Dialogs(DialogResult.Yes))
-            {
-                notice.Show();
-                Assert.True(PumpUntil(() => Field<Button>(notice, "btnOK").Enabled));
-            }
-            notice.Dispose();
+            Sit();
             modSystem.examinee.COURSEDIS = "100,20,5";
             modSystem.examData.ListCSFSELTest = modSystem.examData.GetCSFSELTest(modSystem.examFlow.GetCSFSELData(modSystem.myConfig.sGetCSFSEL, new DortaVelCommon.Filter.ExamDataFilter()), null, null);
             for (int i = 0; i < 5; i++) modSystem.examData.ListCSFSELTest[i].ExamineeAnswer = courseAnswers[i];
@@ -40,9 +31,9 @@ namespace CsTests
 
         static void EndTotal()
         {
-            Sit("2", "3", "4", "1", "");   // 4 right: 80 + 20
+            Sitting("2", "3", "4", "1", "");   // 4 right: 80 + 20
             Assert.Equal("測驗結束。總分：100（合格）", Field<Label>(new frmEnd(false), "labMessage").Text);
-            Sit("2", "1", "", "", "");     // 1 right, 1 wrong: 15 + 20
+            Sitting("2", "1", "", "", "");     // 1 right, 1 wrong: 15 + 20
             Assert.Equal("測驗結束，但作答檔案上傳失敗。總分：35（不合格）", Field<Label>(new frmEnd(true), "labMessage").Text);
         }
 
@@ -51,7 +42,7 @@ namespace CsTests
 
         static void ScoreList()
         {
-            Sit("2", "1", "", "1", "4");
+            Sitting("2", "1", "", "1", "4");
             var frmMain = new frmMainFlow();
             frmMain.GetType().GetMethod("DoCourseScoring", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(frmMain, null);
             var list = new frmScoreList(false);
@@ -67,7 +58,7 @@ namespace CsTests
 
         static void Report()
         {
-            Sit("2", "1", "", "1", "4");
+            Sitting("2", "1", "", "1", "4");
             string resource = AppDomain.CurrentDomain.BaseDirectory + "Resource/zh-tw/";
             var report = (ScoreReport)typeof(ScorePaperProcess).GetMethod("GetScoreReport", BindingFlags.NonPublic | BindingFlags.Static)
                 .Invoke(null, new object[] { modSystem.examinee, resource, false });
@@ -96,7 +87,7 @@ namespace CsTests
 
         static void CleanUp()
         {
-            Sit("2", "3", "4", "1", "");
+            Sitting("2", "3", "4", "1", "");
             Directory.CreateDirectory("/:/ANS.BAK/WDA01");
             string paper = modSystem.examData.ExamPaperFile, images = modSystem.examData.ExamImageFolder, answers = modSystem.examinee.FileRouteAdd;
             Assert.True(File.Exists(paper) && Directory.Exists(images) && Directory.Exists(answers));

@@ -22,20 +22,6 @@ namespace CsTests
         static string Store => (string)AppDomain.CurrentDomain.GetData("store");
         const string AnsBak = "/:/ANS.BAK/";
 
-        /// <summary>Logs in A123456789 and runs the notice until its Start button is enabled; returns the notice.</summary>
-        static frmNotice LoadNotice(DialogResult answer)
-        {
-            PrepareIni();
-            LogIn("A123456789");
-            var notice = new frmNotice();
-            using (new Dialogs(answer))
-            {
-                notice.Show();
-                Assert.True(PumpUntil(() => Field<Button>(notice, "btnOK").Enabled));
-            }
-            return notice;
-        }
-
         [Fact]
         public void TheNoticeShowsTheExamineeAndLoadsTheExam() => Run(NoticeLoads);
 

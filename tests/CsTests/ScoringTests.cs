@@ -20,21 +20,6 @@ namespace CsTests
         static string Store => (string)AppDomain.CurrentDomain.GetData("store");
         static string App => AppDomain.CurrentDomain.BaseDirectory;
 
-        /// <summary>Logs in A123456789 and loads the notice (a fresh exam, no restore).</summary>
-        static void Sit(params string[] settings)
-        {
-            if (Directory.Exists("/:/ANS.BAK/")) Directory.Delete("/:/ANS.BAK/", true);
-            PrepareIni(settings);
-            LogIn("A123456789");
-            var notice = new frmNotice();
-            using (new Dialogs(DialogResult.Yes))
-            {
-                notice.Show();
-                Assert.True(PumpUntil(() => Field<Button>(notice, "btnOK").Enabled));
-            }
-            notice.Dispose();
-        }
-
         static void CallPrivate(object target, string name) =>
             target.GetType().GetMethod(name, System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(target, null);
 
