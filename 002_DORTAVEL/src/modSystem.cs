@@ -55,6 +55,10 @@ namespace DORTAVEL
         /// <summary>Starts a program, waiting for it to end when bWait.</summary>
         public static void Cmd(string sFile, string sArguments, bool bWait)
         {
+            // Mono on Unix splits the arguments by shell rules, where a backslash escapes the next
+            // character; doubled, each reaches the program as the one backslash Windows passes on.
+            if (Environment.OSVersion.Platform == PlatformID.Unix)
+                sArguments = sArguments.Replace("\\", "\\\\");
             using (Process p = Process.Start(new ProcessStartInfo(sFile, sArguments) { UseShellExecute = false, WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory }))
             {
                 if (bWait)
