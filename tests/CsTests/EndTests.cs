@@ -54,6 +54,17 @@ namespace CsTests
         }
 
         [Fact]
+        public void TheScoreSummaryShowsEachPartAndTheTotal() => Run(Summary);
+
+        static void Summary()
+        {
+            Sitting("2", "3", "4", "1", "");
+            var summary = new frmScoreSummary(false);
+            var rows = Field<ListView>(summary, "lvScore").Items.Cast<ListViewItem>().Select(i => i.SubItems[0].Text + "=" + i.SubItems[1].Text);
+            Assert.Equal(new[] { "學科=80", "術科=20", "總分=100 (合格)" }, rows);
+        }
+
+        [Fact]
         public void TheScoreReportCarriesTheSittingsFieldsAndQRCode() => Run(Report);
 
         static void Report()
