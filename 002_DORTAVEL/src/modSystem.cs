@@ -39,8 +39,7 @@ namespace DORTAVEL
 
         public static void DeleteFolder(string sPath)
         {
-            if (Directory.Exists(sPath))
-                Directory.Delete(sPath, true);
+            SYSAZAFunctions.modSystem.DeleteFolder(sPath);
         }
 
         public static void CopyFolder(string sSource, string sTarget, bool bOverwrite)
