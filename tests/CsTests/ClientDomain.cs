@@ -54,15 +54,13 @@ namespace CsTests
         /// <summary>In the client domain: the start-up, then the examinee logged in through frmLogin.</summary>
         public static void LogIn(string sLoginID)
         {
-            frmSplashInitialize();
+            DORTAVEL.frmSplash.Initialize();
             var login = new DORTAVEL.frmLogin();
             login.Show();
             Field<System.Windows.Forms.TextBox>(login, "txtLoginID").Text = sLoginID;
             Handler(login, "btnOK_Click");
             login.Dispose();
         }
-
-        static void frmSplashInitialize() => DORTAVEL.frmSplash.Initialize();
 
         /// <summary>
         /// In the client domain: with the settings given, logs in A123456789 and runs the notice
