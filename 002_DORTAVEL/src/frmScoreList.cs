@@ -25,7 +25,8 @@ namespace DORTAVEL
             // An upload archive counts only if it sits under today's date folder. A results window
             // opened after midnight for a test taken the day before does not see it, and the
             // upload-file panel stays hidden.
-            if (File.Exists(AppDomain.CurrentDomain.BaseDirectory + @"HistoryBackup\" + DateTime.Now.ToString("yyyy-MM-dd") + @"\" + modSystem.examinee.ID + ".7z"))
+            string sToday = AppDomain.CurrentDomain.BaseDirectory + @"HistoryBackup\" + DateTime.Now.ToString("yyyy-MM-dd") + @"\";
+            if (Directory.Exists(sToday) && Directory.GetFiles(sToday, modSystem.examinee.ID + "_*.7z").Length > 0)
             {
                 _bHaveUploadFile = true;
             }

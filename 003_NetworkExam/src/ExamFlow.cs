@@ -628,7 +628,10 @@ namespace NetworkExam
                     // Method 1 sends the file through the Async endpoint; any other value uses
                     // UploadANSFile with the filter alone.
                     if (mUploadMethod == 1)
-                        UploadFileAsync(sServerPath, oFilter, sZipFile);
+                    {
+                        if (!UploadFileAsync(sServerPath, oFilter, sZipFile))
+                            throw new Exception("UploadFileAsync() return false.");
+                    }
                     else
                         ServerTransaction.UploadANSFile(sServerPath, oFilter);
                     bResult = true;
@@ -655,7 +658,10 @@ namespace NetworkExam
                 {
                     _Log.WriteLog("Start to UploadANSFileRetry by " + sServerPath);
                     if (mUploadMethod == 1)
-                        UploadFileAsync(sServerPath, oFilter, sZipFile);
+                    {
+                        if (!UploadFileAsync(sServerPath, oFilter, sZipFile))
+                            throw new Exception("UploadFileAsync() return false.");
+                    }
                     else
                         ServerTransaction.UploadANSFile(sServerPath, oFilter);
                 }
@@ -704,7 +710,8 @@ namespace NetworkExam
                         if (mUploadMethod == 1)
                         {
                             _Log.WriteLog("Start to UploadFileAsync by " + sServerPath);
-                            UploadFileAsync(sServerPath, oFilter, sZipFile);
+                            if (!UploadFileAsync(sServerPath, oFilter, sZipFile))
+                                throw new Exception("UploadFileAsync() return false.");
                         }
                         else
                         {
@@ -755,7 +762,8 @@ namespace NetworkExam
                             if (mUploadMethod == 1)
                             {
                                 _Log.WriteLog("Start to UploadFileAsync by " + sServerPath);
-                                UploadFileAsync(sServerPath, oFilter, sZipFile);
+                                if (!UploadFileAsync(sServerPath, oFilter, sZipFile))
+                                    throw new Exception("UploadFileAsync() return false.");
                             }
                             else
                             {
@@ -915,13 +923,8 @@ namespace NetworkExam
             }
         }
 
-        /// <summary>
-        /// Removes an earlier sitting's local answer files and folders before the exam files are
-        /// loaded again, as DeleteLocalTempFiles does.
-        /// </summary>
         public void DeleteLocalANSFiles(List<string> lstFile, List<string> lstDirectory)
         {
-            DeleteLocalTempFiles(lstFile, lstDirectory);
         }
 
         public string GetLocalExamImageFolder()

@@ -92,7 +92,8 @@ int WritePrivateProfileStringA(const char *app, const char *key, const char *val
     if (!app || !key || !file) return 0;
     char *path = unix_path(file), *text = read_all(path);
     if (!text) text = strdup("");
-    size_t cap = strlen(text) + strlen(app) + strlen(key) + (value ? strlen(value) : 0) + 16;
+    /* Every line is written back with CRLF, so an LF-only file can grow to twice its size. */
+    size_t cap = 2 * strlen(text) + strlen(app) + strlen(key) + (value ? strlen(value) : 0) + 16;
     char *out = malloc(cap);
     out[0] = 0;
     int in = 0, done = 0;

@@ -82,6 +82,12 @@ namespace CsTests
         {
             Assert.False(flow.bManagerAvailable("http://127.0.0.1:18099/api/Login/LoginAvailable"));
             Assert.False(flow.SendExamStatus("http://127.0.0.1:18099/api/Login/ReportClientStatus/", new ClientStatusFilter { ID = "A123456789" }));
+            // A push upload (method 1) of the score archive to a stopped server fails the call.
+            Directory.CreateDirectory(AppDomain.CurrentDomain.BaseDirectory + "TEMP");
+            File.WriteAllText(AppDomain.CurrentDomain.BaseDirectory + "TEMP\\ANS.MDB", "database");
+            string zip = Path.Combine(ServerFixture.NewFolder(), "A123456789Score_0932.7z");
+            Assert.False(flow.UploadANSFile("http://127.0.0.1:18099/api/FileAccess/UploadANSFile", Filter("A123456789Score_0932.7z"), zip, fx.ClientRoot, 1, null, 1));
+            Assert.True(File.Exists(zip));
             Assert.True(flow.bManagerAvailable(url + "api/Login/LoginAvailable"));
             Assert.True(flow.SendExamStatus(url + "api/Login/ReportClientStatus/", new ClientStatusFilter { ID = "A123456789", ClientStatus = 2 }));
             Assert.Contains("A123456789\t", File.ReadAllText(Path.Combine(fx.Store, "status.log")));
