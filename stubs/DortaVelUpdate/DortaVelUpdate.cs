@@ -2,7 +2,8 @@
 //   DortaVelUpdate.exe ",<program folder>,<FilesUpdated URL>,<program path>,<log folder>"
 // it waits for the program to end, downloads the update archive (the GetUpdateZipFile route
 // beside FilesUpdated), extracts it over the program folder, tells the server through FilesUpdated
-// which client was updated, and records each step in DortaVelUpdate.log in the log folder.
+// which client was updated, starts the program again from its path, and records each step in
+// DortaVelUpdate.log in the log folder.
 using System;
 using System.Diagnostics;
 using System.IO;
@@ -39,6 +40,9 @@ static class DortaVelUpdate
             client.UploadString(filesUpdated, "{\"Message\":\"" + Environment.MachineName + "\"}");
         }
         write("reported " + filesUpdated);
+
+        Process.Start(new ProcessStartInfo(program) { UseShellExecute = false, WorkingDirectory = Path.GetDirectoryName(program) });
+        write("restarted " + program);
     }
 
     static string CommandLine(int pid)

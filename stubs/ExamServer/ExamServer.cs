@@ -2,14 +2,16 @@
 // It answers every route the exam client calls from a data folder and keeps every upload in a
 // store folder:
 //   data/server.json   login-open flag, supervisor card and password, update flag
-//   data/roster.json   examinees by login ID, each with the login result code the server gives
-//   data/exams/<DIRADD>/EXAM/, ANS/   packed as 7z on request; paper.pdf; TBList.txt
+//   data/roster.json   examinees by login ID, with their exam window and any result an operator set
+//   data/exams/<DIRADD>/EXAM/, ANS/   packed as 7z on request; paper.pdf; TBList.txt;
+//                      CSFSEL.json, CSFAP.json, the paper's course and fill-in questions
 //   data/images/       the course images, packed as 7z on request
-//   data/CSFSEL.json, CSFAP.json       course and fill-in questions
 //   data/update/, data/DortaVel.ini    a client update and newer settings, when present
 //   CodeJudge?ExamPlaceNo=&PaperNo=&PersonalID=&ExamDate=&TBLList=   the online code judge's page
 //   store/SCRCenter/<ExamNo>/...       answer archives and DAT files, served back on a restore
-//   store/<Route>/...                  every other upload; store/status.log, the status reports
+//   store/<Route>/...                  every other upload; store/status.log, the status reports;
+//   store/logins.log                   each successful login, so that a second one is refused (-4)
+//   store/updated.log                  the machines that reported their update, offered it no more
 // Pull routes (a filter with SourcePath) fetch that URL from the client's file service.
 // Start: mono ExamServer.exe [--port 8080] [--data <folder>, default: data beside it] [--store <folder>, default: examstore in the temp folder]
 using System;
@@ -29,7 +31,8 @@ public class ExamServer
     public class RosterEntry
     {
         public string LoginID { get; set; }
-        public int ResultCode { get; set; }
+        /// <summary>A login result an operator set on the server: -1 refused, -5 moved to another PC, -6 login system error.</summary>
+        public int ResultSetByOperator { get; set; }
         public Examinee Examinee { get; set; }
     }
 
@@ -207,8 +210,8 @@ public class ExamServer
                 var u = Body<UploadANSFilter>(body);
                 return Json(LastAnswerArchive(ScrFolder(u)) != null);
             case "havenewsetting": return FileOrEmpty(DataFile("DortaVel.ini"));
-            case "getcsfsel": return Json(Records<CSFSEL>("CSFSEL.json"));
-            case "getcsfap": return Json(Records<CSFAP>("CSFAP.json"));
+            case "getcsfsel": return Json(Records<CSFSEL>(Path.Combine(Below(Path.Combine(Data, "exams"), Body<ExamDataFilter>(body).DIRADD), "CSFSEL.json")));
+            case "getcsfap": return Json(Records<CSFAP>(Path.Combine(Below(Path.Combine(Data, "exams"), Body<ExamDataFilter>(body).DIRADD), "CSFAP.json")));
             case "getscrselans":
                 var fs = Body<ExamDataFilter>(body);
                 return Json(Records<SELANS>(Path.Combine(Store, "uploadscrselans.json")).Where(a => a.ID == fs.ID && a.EXAMNO == fs.ExamNo).ToList());
@@ -239,7 +242,10 @@ public class ExamServer
                 // The online code judge's page for one examinee and paper.
                 return Encoding.UTF8.GetBytes("<html><body><h1>Code judge</h1><p>Exam place " + q["ExamPlaceNo"] + ", paper " + q["PaperNo"]
                     + ", examinee " + q["PersonalID"] + ", date " + q["ExamDate"] + "</p><p>Tables: " + q["TBLList"] + "</p></body></html>");
-            case "haveupdatefile": return Json(Server.HaveUpdateFile && Directory.Exists(DataFile("update")));
+            case "haveupdatefile":
+                // A client (<machine>_<last part of its IP>) whose machine reported its update is offered it no more.
+                string updated = Path.Combine(Store, "updated.log");
+                return Json(Server.HaveUpdateFile && Directory.Exists(DataFile("update")) && !(File.Exists(updated) && File.ReadLines(updated).Any(m => (q["ClientName"] ?? "").StartsWith(m + "_"))));
             case "getupdatezipfile": return Packed(DataFile("update"));
             case "filesupdated":
                 Directory.CreateDirectory(Store);
@@ -267,19 +273,29 @@ public class ExamServer
     }
 
     /// <summary>
-    /// The roster's answer for a login ID: its result code and examinee. A repeated login (-4, -5,
-    /// -6) passes with the supervisor's card and password; an unknown ID gives -2.
+    /// The login result for an ID: -2 when it is not in the roster, -1 when an operator refused it,
+    /// -3 outside its EXAMDATE BGNTIME-ENDTIME, -5 or -6 as an operator set, -4 when it has already
+    /// logged in; the supervisor's card and password let -4, -5 and -6 through. Each successful
+    /// login is recorded in the store.
     /// </summary>
     ServerTransactionAnswer Login(LoginFilter f)
     {
         var entry = Records<RosterEntry>("roster.json").FirstOrDefault(r => string.Equals(r.LoginID, f.sLoginID, StringComparison.OrdinalIgnoreCase));
         if (entry == null) return new ServerTransactionAnswer { ResultCode = (int)Constant.LoginResult.NotExist };
-        int code = entry.ResultCode;
+        var e = entry.Examinee;
+        string logins = Path.Combine(Store, "logins.log"), now = DateTime.Now.ToString("yyyyMMdd HHmm");
+        int code = entry.ResultSetByOperator;
+        if (code != (int)Constant.LoginResult.Failure && (string.CompareOrdinal(now, e.EXAMDATE + " " + e.BGNTIME) < 0 || string.CompareOrdinal(now, e.EXAMDATE + " " + e.ENDTIME) > 0))
+            code = (int)Constant.LoginResult.ErrorExamTime;
+        else if (code == 0 && File.Exists(logins) && File.ReadLines(logins).Any(l => l.Split('\t')[0] == entry.LoginID))
+            code = (int)Constant.LoginResult.LoginTwice;
         if (code <= -4 && f.sCardID == Server.ExamWorkerCard && f.sCardPass == Server.ExamWorkerPWD && (f.sCardPass ?? "") != "")
             code = 0;
-        if (entry.Examinee != null)
-            entry.Examinee.CARDID = Server.ExamWorkerCard;
-        return new ServerTransactionAnswer { ResultCode = code, Examinee = entry.Examinee };
+        if (code == 0)
+            File.AppendAllText(logins, entry.LoginID + "\t" + now + Environment.NewLine);
+        if (e != null)
+            e.CARDID = Server.ExamWorkerCard;
+        return new ServerTransactionAnswer { ResultCode = code, Examinee = e };
     }
 
     public class ServerTransactionAnswer

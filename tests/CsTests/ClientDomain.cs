@@ -59,6 +59,12 @@ namespace CsTests
             login.Show();
             Field<System.Windows.Forms.TextBox>(login, "txtLoginID").Text = sLoginID;
             Handler(login, "btnOK_Click");
+            // A repeated login is let through with the supervisor's password, as a supervisor would.
+            if (Field<System.Windows.Forms.TextBox>(login, "txtExamWorkerPWD").Visible)
+            {
+                Field<System.Windows.Forms.TextBox>(login, "txtExamWorkerPWD").Text = "1234";
+                Handler(login, "btnOK_Click");
+            }
             login.Dispose();
         }
 

@@ -21,7 +21,7 @@ namespace CsTests
         {
             Sit();
             modSystem.examinee.COURSEDIS = "100,20,5";
-            modSystem.examData.ListCSFSELTest = modSystem.examData.GetCSFSELTest(modSystem.examFlow.GetCSFSELData(modSystem.myConfig.sGetCSFSEL, new DortaVelCommon.Filter.ExamDataFilter()), null, null);
+            modSystem.examData.ListCSFSELTest = modSystem.examData.GetCSFSELTest(modSystem.examFlow.GetCSFSELData(modSystem.myConfig.sGetCSFSEL, new DortaVelCommon.Filter.ExamDataFilter { DIRADD = "TQC+WD6" }), null, null);
             for (int i = 0; i < 5; i++) modSystem.examData.ListCSFSELTest[i].ExamineeAnswer = courseAnswers[i];
             modSystem.examData.Skillscores = new[,] { { "1", "20" }, { "2", "0" }, { "3", "0" }, { "4", "0" }, { "5", "0" } };
         }

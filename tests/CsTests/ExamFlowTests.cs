@@ -22,7 +22,15 @@ namespace CsTests
 
         public ServerFixture()
         {
-            Server = new ExamServer(18080, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data"), Store);
+            // A copy of the sample data in which the sample exam day is today, as the start script makes.
+            string sample = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data"), data = NewFolder() + "data";
+            foreach (string file in Directory.GetFiles(sample, "*", SearchOption.AllDirectories))
+            {
+                Directory.CreateDirectory(Path.GetDirectoryName(data + file.Substring(sample.Length)));
+                File.Copy(file, data + file.Substring(sample.Length));
+            }
+            File.WriteAllText(Path.Combine(data, "roster.json"), File.ReadAllText(Path.Combine(sample, "roster.json")).Replace("\"EXAMDATE\": \"20261215\"", "\"EXAMDATE\": \"" + DateTime.Now.ToString("yyyyMMdd") + "\""));
+            Server = new ExamServer(18080, data, Store);
             Server.Start();
             service = new DortaVelService(ClientRoot, 18081);
             service.Start();
@@ -56,26 +64,6 @@ namespace CsTests
 
         static UploadANSFilter Filter(string fileName, string source = "") =>
             new UploadANSFilter { PID = "P123456789", ID = "A123456789", ExamNo = "1151215", ExamPaperNo = "WD6", DIRADD = "TQC+WD6", FileName = fileName, SourcePath = source };
-
-        [Fact]
-        public void LoginAnswersTheRostersResultCode()
-        {
-            var examinee = flow.ExamineeLogin(url + "api/Login/ClientLogin/", new LoginFilter { sLoginID = "A123456789" }, out int code);
-            Assert.Equal(0, code);
-            Assert.Equal("王小明", examinee.NAME);
-            Assert.Equal("TQC+WD6", examinee.DIRADD);
-            Assert.Equal(5, examinee.SKILLNUM);
-
-            Assert.Null(flow.ExamineeLogin(url + "api/Login/ClientLogin/", new LoginFilter { sLoginID = "Z000000000" }, out code));
-            Assert.Equal((int)Constant.LoginResult.NotExist, code);
-
-            flow.ExamineeLogin(url + "api/Login/ClientLogin/", new LoginFilter { sLoginID = "D123456789" }, out code);
-            Assert.Equal((int)Constant.LoginResult.ExamNoReset, code);
-            flow.ExamineeLogin(url + "api/Login/ClientLogin/", new LoginFilter { sLoginID = "D123456789", sCardID = "W001", sCardPass = "1234" }, out code);
-            Assert.Equal(0, code);
-            Assert.True(flow.bEnabledClientLogin(url + "api/Login/LoginAvailable"));
-            Assert.Equal("1234", flow.GetExamWorkerPWD(url + "api/Login/GetExamWorkerPWD"));
-        }
 
         [Fact]
         public void AServerThatIsDownIsReportedNotThrown()
@@ -132,7 +120,7 @@ namespace CsTests
         [Fact]
         public void RecordListsComeFromTheServer()
         {
-            var filter = new ExamDataFilter { ItemClassNo = "TQC", ExamNo = "1151215", ID = "A123456789", ExamPaperNo = "WD6" };
+            var filter = new ExamDataFilter { ItemClassNo = "TQC", ExamNo = "1151215", ID = "A123456789", ExamPaperNo = "WD6", DIRADD = "TQC+WD6" };
             var questions = flow.GetCSFSELData(url + "api/ExamData/GetCSFSEL", filter);
             Assert.Equal(5, questions.Count);
             Assert.Equal("第2題：下列何者正確？", questions[1].TOPIC);

@@ -31,6 +31,7 @@ namespace CsTests
                 ("D123456789", r.GetString("FORM_Login", "MSG_LoginTwiceOnOtherPC"), true),
                 ("E123456789", r.GetString("FORM_Login", "MSG_LoginSystemError"), true),
             };
+            LogIn("C123456789");
             foreach (var (id, message, supervisor) in cases)
             {
                 modSystem.mLoginResult = 0;
@@ -41,6 +42,13 @@ namespace CsTests
                 Assert.Equal(message, Field<TextBox>(login, "txtWarning").Text);
                 Assert.Equal(supervisor, Field<TextBox>(login, "txtExamWorkerPWD").Visible);
                 Assert.Equal(id == "D123456789" ? (int)Constant.LoginResult.ExamNoReset : 0, modSystem.mLoginResult);
+                if (supervisor)
+                {
+                    Assert.Equal("W001", Field<TextBox>(login, "txtExamWorker").Text);
+                    Field<TextBox>(login, "txtExamWorkerPWD").Text = "1234";
+                    Handler(login, "btnOK_Click");
+                    Assert.Equal(DialogResult.OK, login.DialogResult);
+                }
                 login.Dispose();
             }
 

@@ -114,7 +114,7 @@ namespace CsTests
             string[] lines = File.ReadAllLines(opened);
             Assert.Contains("file:///" + modSystem.examData.ExamPaperFile, lines);
             Assert.Contains(modSystem.examinee.FileRouteAdd, lines);
-            Assert.Single(lines, l => System.Text.RegularExpressions.Regex.IsMatch(l, "^http://127.0.0.1:8888/exam\\?username=A123456789&exam-id=1151215&pid=TQC\\+WD6&examdate=20261215&nonce=[-0-9a-f]+&hmac=[0-9a-f]{64}$"));
+            Assert.Single(lines, l => System.Text.RegularExpressions.Regex.IsMatch(l, "^http://127.0.0.1:8888/exam\\?username=A123456789&exam-id=1151215&pid=TQC\\+WD6&examdate=" + DateTime.Now.ToString("yyyyMMdd") + "&nonce=[-0-9a-f]+&hmac=[0-9a-f]{64}$"));
             exam.Hide();
         }
 

@@ -31,7 +31,7 @@ namespace CsTests
             Sit();
             // 2 points a right answer, 5 off a wrong one; the keys are 2, 3, 4, 1, 2.
             modSystem.examinee.COURSEDIS = "100,20,5";
-            var questions = modSystem.examData.GetCSFSELTest(modSystem.examFlow.GetCSFSELData(modSystem.myConfig.sGetCSFSEL, new DortaVelCommon.Filter.ExamDataFilter()), null, null);
+            var questions = modSystem.examData.GetCSFSELTest(modSystem.examFlow.GetCSFSELData(modSystem.myConfig.sGetCSFSEL, new DortaVelCommon.Filter.ExamDataFilter { DIRADD = "TQC+WD6" }), null, null);
             string[] answers = { "2", "1", "", "1", "4" };
             for (int i = 0; i < 5; i++) questions[i].ExamineeAnswer = answers[i];
             modSystem.examData.ListCSFSELTest = questions;
@@ -55,7 +55,7 @@ namespace CsTests
         static void FillIn()
         {
             Sit();
-            modSystem.examData.ListCSFAPTest = modSystem.examData.GetCSFAPTest(modSystem.examFlow.GetCSFAPData(modSystem.myConfig.sGetCSFAP, new DortaVelCommon.Filter.ExamDataFilter()), null, null);
+            modSystem.examData.ListCSFAPTest = modSystem.examData.GetCSFAPTest(modSystem.examFlow.GetCSFAPData(modSystem.myConfig.sGetCSFAP, new DortaVelCommon.Filter.ExamDataFilter { DIRADD = "TQC+WD6" }), null, null);
             modSystem.examData.ListCSFAPTest[0].TYPE = "0";
             modSystem.examData.ListCSFAPTest[1].ERRDSCR = true;
             var exam = new frmFillBlankExam();

@@ -72,20 +72,8 @@ namespace CsTests
             var refused = new frmLogin();
             Field<TextBox>(refused, "txtLoginID").Text = "B123456789";
             Handler(refused, "btnOK_Click");
-            Assert.Contains("20261215 0800~2359", Field<TextBox>(refused, "txtWarning").Text);
+            Assert.Contains("20251215 0000~2359", Field<TextBox>(refused, "txtWarning").Text);
             Assert.NotEqual(DialogResult.OK, refused.DialogResult);
-
-            var twice = new frmLogin();
-            twice.Show();
-            Field<TextBox>(twice, "txtLoginID").Text = "C123456789";
-            Handler(twice, "btnOK_Click");
-            Assert.True(Field<TextBox>(twice, "txtExamWorker").Visible);
-            Assert.Equal("W001", Field<TextBox>(twice, "txtExamWorker").Text);
-            Field<TextBox>(twice, "txtExamWorkerPWD").Text = "1234";
-            Handler(twice, "btnOK_Click");
-            Assert.Equal(DialogResult.OK, twice.DialogResult);
-            Assert.Equal("張大同", modSystem.examinee.NAME);
-            Assert.Equal(modSystem.myResource.GetString("General", "DEF_SkillName"), modSystem.myConfig.sSkillString);
         }
     }
 }
