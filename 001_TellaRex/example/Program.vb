@@ -1,31 +1,31 @@
 ''' <summary>Prints what TellaRex finds on this machine.</summary>
 Module Program
     Sub Main()
-        Dim win As New clsWindowsVersionINFO
-        Console.WriteLine("Computer: " & win.ComputerName)
-        Console.WriteLine("OS: " & win.OSProductName & " " & win.OSVersion)
-        Console.WriteLine("UAC enabled: " & win.bEnabledUAC)
-        Console.WriteLine("LMCompatibilityLevel: " & win.LMCompatibilityLevel)
-        For i = 0 To CInt(win.NetworkCount) - 1
-            Console.WriteLine("Address: " & win.NetworkName(i) & " " & win.IP(i))
+        Dim objWindows As New clsWindowsVersionINFO
+        Console.WriteLine("Computer: " & objWindows.ComputerName)
+        Console.WriteLine("OS: " & objWindows.OSProductName & " " & objWindows.OSVersion)
+        Console.WriteLine("UAC enabled: " & objWindows.bEnabledUAC)
+        Console.WriteLine("LMCompatibilityLevel: " & objWindows.LMCompatibilityLevel)
+        For lvI = 0 To CInt(objWindows.NetworkCount) - 1
+            Console.WriteLine("Address: " & objWindows.NetworkName(lvI) & " " & objWindows.IP(lvI))
         Next
 
-        Dim comp As New clsComponentChecker
-        For i = 0 To CInt(comp.FrmaeworkVersionCount) - 1
-            Console.WriteLine("Framework " & comp.FrmaeworkVersion(i) & ": " & comp.FrameworkProductName(i) & " at " & comp.FrameworkInstallPath(i))
+        Dim objComponent As New clsComponentChecker
+        For lvI = 0 To CInt(objComponent.FrmaeworkVersionCount) - 1
+            Console.WriteLine("Framework " & objComponent.FrmaeworkVersion(lvI) & ": " & objComponent.FrameworkProductName(lvI) & " at " & objComponent.FrameworkInstallPath(lvI))
         Next
-        For i = 0 To CInt(comp.ComponentCount) - 1
-            Console.WriteLine("Component " & comp.ComponentProductName(i) & ": " & comp.ComponentKeyNodeValue(i))
+        For lvI = 0 To CInt(objComponent.ComponentCount) - 1
+            Console.WriteLine("Component " & objComponent.ComponentProductName(lvI) & ": " & objComponent.ComponentKeyNodeValue(lvI))
         Next
 
-        Dim office As New clsOfficeVersionINFO
-        Dim apps = {"Word", "Excel", "PowerPoint", "Access"}
-        For i = 0 To office.OfficeVersionCount - 1
-            Console.WriteLine("Office " & office.OfficeVersionList.Split("|"c)(i) & ": " & office.ProductName(i) & " at " & office.InstallRootPath(i) & ", activated: " & office.BeOfficeActivated(i))
-            For a = 1 To 4
-                Console.WriteLine("  " & apps(a - 1) & ": installed " & office.BeInstall(i, a) & ", PIA " & office.BePIAInstall(i, a))
+        Dim objOffice As New clsOfficeVersionINFO
+        Dim sApps() As String = {"Word", "Excel", "PowerPoint", "Access"}
+        For lvI = 0 To objOffice.OfficeVersionCount - 1
+            Console.WriteLine("Office " & objOffice.OfficeVersionList.Split("|"c)(lvI) & ": " & objOffice.ProductName(lvI) & " at " & objOffice.InstallRootPath(lvI) & ", activated: " & objOffice.BeOfficeActivated(lvI))
+            For lvApp = 1 To 4
+                Console.WriteLine("  " & sApps(lvApp - 1) & ": installed " & objOffice.BeInstall(lvI, lvApp) & ", PIA " & objOffice.BePIAInstall(lvI, lvApp))
             Next
         Next
-        Console.WriteLine("Access OLEDB: " & office.AccessOLEDB_BitVersion)
+        Console.WriteLine("Access OLEDB: " & objOffice.AccessOLEDB_BitVersion)
     End Sub
 End Module

@@ -8,6 +8,6 @@ namespace DortaVelCommon
         /// <summary>The page frmConfig opens on: the whole settings page, or the server address alone.</summary>
         public enum ConfigFormStartPage { Normal = 0, ManagerIP = 1 }
 
-        public enum LoginRole { Examinee = 0, ExamWorker = 1 }
+        public enum LoginRole { Examinee = 0 }
     }
 }

@@ -26,12 +26,24 @@ namespace DORTAVEL
         public string ExamPaperNo { get; set; }
         public string MODEL { get; set; }
 
-        public bool bHaveCourseExam => MODEL == "11" || MODEL == "21" || MODEL == "31";
-        public bool bHaveSkillExam => MODEL == "21" || MODEL == "22";
-        public bool bHaveFillBlankExam => MODEL == "31" || MODEL == "32";
+        public bool bHaveCourseExam
+        {
+            get { return MODEL == "11" || MODEL == "21" || MODEL == "31"; }
+        }
+        public bool bHaveSkillExam
+        {
+            get { return MODEL == "21" || MODEL == "22"; }
+        }
+        public bool bHaveFillBlankExam
+        {
+            get { return MODEL == "31" || MODEL == "32"; }
+        }
 
         /// <summary>The reload-originals button, per item class: [&lt;ItemClassNo&gt;] ShowReloadFiles=YES in DortaVel.ini.</summary>
-        public bool bShowReloadFiles => Common.GetExamSetting(ItemClassNo, "ShowReloadFiles", "NO").ToUpper() == "YES";
+        public bool bShowReloadFiles
+        {
+            get { return Common.GetExamSetting(ItemClassNo, "ShowReloadFiles", "NO").ToUpper() == "YES"; }
+        }
 
         public bool bShowBrowser { get; set; }
         public string sBrowserButtonImage { get; set; } = "";
@@ -52,7 +64,10 @@ namespace DORTAVEL
         public string sScoreEXE { get; set; } = "";
 
         /// <summary>sScoreFiles as a list.</summary>
-        public string[] ScoreFile => (sScoreFiles ?? "").Split(new[] { '|' }, StringSplitOptions.RemoveEmptyEntries).Select(s => s.Trim()).ToArray();
+        public string[] ScoreFile
+        {
+            get { return (sScoreFiles ?? "").Split(new[] { '|' }, StringSplitOptions.RemoveEmptyEntries).Select(s => s.Trim()).ToArray(); }
+        }
 
         /// <summary>
         /// Scores the skill answers: runs the scorer of [SkillAutoScore&lt;i&gt;] (sScoreEXE, with the

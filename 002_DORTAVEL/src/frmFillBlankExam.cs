@@ -1,5 +1,4 @@
 using System;
-using System.Drawing;
 using System.Windows.Forms;
 using DORTAVEL.Model;
 
@@ -14,41 +13,64 @@ namespace DORTAVEL
     public class frmFillBlankExam : baseForm
     {
         private readonly SystemResource oSource = modSystem.myResource;
-        private readonly Timer timerExam = new Timer { Interval = 1000 };
-        private readonly Label labTime = new Label { Dock = DockStyle.Top, Height = 30, TextAlign = ContentAlignment.MiddleCenter };
         private int mLeftSec;
         private bool bCloseSystem = false;
 
+        private System.ComponentModel.IContainer components = null;
+        private System.Windows.Forms.Timer timerExam;
+        private System.Windows.Forms.Panel panelItems;
+        private System.Windows.Forms.Label labTime;
+        private System.Windows.Forms.Button btnFinish;
+
         public frmFillBlankExam()
         {
-            StartPosition = FormStartPosition.CenterScreen;
-            ClientSize = new Size(640, 480);
-            MinimizeBox = false;
-            MaximizeBox = false;
+            InitializeComponent();
             mLeftSec = modSystem.examinee.SKILLTIME * 60 - modSystem.examinee.SPENDTIME;
 
-            Panel panelItems = new Panel { Dock = DockStyle.Fill, AutoScroll = true };
             int iTop = 10;
             foreach (CSFAPTest item in modSystem.examData.ListCSFAPTest)
             {
-                panelItems.Controls.Add(new Label { Text = string.Format(oSource.GetString("FORM_FillBlankExam", "LAB_Item"), item.ApNo), Left = 20, Top = iTop + 3, Width = 100 });
-                TextBox txtAnswer = new TextBox { Name = "txtAnswer" + item.ApNo, Text = item.ExamineeAnswer, Tag = item, Left = 130, Top = iTop, Width = 460 };
-                txtAnswer.TextChanged += (s, e) => ((CSFAPTest)((TextBox)s).Tag).ExamineeAnswer = ((TextBox)s).Text;
-                txtAnswer.Leave += (s, e) => SaveAnswers();
+                Label labItem = new Label();
+                labItem.Text = string.Format(oSource.GetString("FORM_FillBlankExam", "LAB_Item"), item.ApNo);
+                labItem.Left = 20;
+                labItem.Top = iTop + 3;
+                labItem.Width = 100;
+                panelItems.Controls.Add(labItem);
+                TextBox txtAnswer = new TextBox();
+                txtAnswer.Name = "txtAnswer" + item.ApNo;
+                txtAnswer.Text = item.ExamineeAnswer;
+                txtAnswer.Tag = item;
+                txtAnswer.Left = 130;
+                txtAnswer.Top = iTop;
+                txtAnswer.Width = 460;
+                txtAnswer.TextChanged += new System.EventHandler(this.txtAnswer_TextChanged);
+                txtAnswer.Leave += new System.EventHandler(this.txtAnswer_Leave);
                 panelItems.Controls.Add(txtAnswer);
                 iTop += 32;
             }
-            Button btnFinish = new Button { Name = "btnFinish", Text = oSource.GetString("FORM_FillBlankExam", "BTN_Finish"), Dock = DockStyle.Bottom, Height = 36 };
-            btnFinish.Click += btnFinish_Click;
-            Controls.Add(panelItems);
-            Controls.Add(labTime);
-            Controls.Add(btnFinish);
+            btnFinish.Text = oSource.GetString("FORM_FillBlankExam", "BTN_Finish");
 
             ShowTime();
-            timerExam.Tick += timerExam_Tick;
-            Shown += (s, e) => timerExam.Start();
-            FormClosing += frmFillBlankExam_FormClosing;
-            FormClosed += (s, e) => timerExam.Dispose();
+        }
+
+        private void txtAnswer_TextChanged(object sender, EventArgs e)
+        {
+            ((CSFAPTest)((TextBox)sender).Tag).ExamineeAnswer = ((TextBox)sender).Text;
+        }
+
+        private void txtAnswer_Leave(object sender, EventArgs e)
+        {
+            SaveAnswers();
+        }
+
+        private void frmFillBlankExam_Shown(object sender, EventArgs e)
+        {
+            timerExam.Start();
+        }
+
+        private void frmFillBlankExam_FormClosed(object sender, FormClosedEventArgs e)
+        {
+            timerExam.Dispose();
         }
 
         private void ShowTime()
@@ -95,5 +117,76 @@ namespace DORTAVEL
             if (!bCloseSystem && e.CloseReason == CloseReason.UserClosing)
                 e.Cancel = true;
         }
+
+        /// <summary>
+        /// 清除任何使用中的資源。
+        /// </summary>
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing && (components != null))
+            {
+                components.Dispose();
+            }
+            base.Dispose(disposing);
+        }
+
+        #region Windows Form 設計工具產生的程式碼
+        /// <summary>
+        /// 此為設計工具支援所需的方法 - 請勿使用程式碼編輯器修改這個方法的內容。
+        /// </summary>
+        private void InitializeComponent()
+        {
+            this.components = new System.ComponentModel.Container();
+            this.timerExam = new System.Windows.Forms.Timer(this.components);
+            this.panelItems = new System.Windows.Forms.Panel();
+            this.labTime = new System.Windows.Forms.Label();
+            this.btnFinish = new System.Windows.Forms.Button();
+            this.SuspendLayout();
+            // 
+            // timerExam
+            // 
+            this.timerExam.Interval = 1000;
+            this.timerExam.Tick += new System.EventHandler(this.timerExam_Tick);
+            // 
+            // panelItems
+            // 
+            this.panelItems.AutoScroll = true;
+            this.panelItems.Dock = System.Windows.Forms.DockStyle.Fill;
+            this.panelItems.Name = "panelItems";
+            this.panelItems.TabIndex = 0;
+            // 
+            // labTime
+            // 
+            this.labTime.Dock = System.Windows.Forms.DockStyle.Top;
+            this.labTime.Name = "labTime";
+            this.labTime.Size = new System.Drawing.Size(640, 30);
+            this.labTime.TabIndex = 1;
+            this.labTime.TextAlign = System.Drawing.ContentAlignment.MiddleCenter;
+            // 
+            // btnFinish
+            // 
+            this.btnFinish.Dock = System.Windows.Forms.DockStyle.Bottom;
+            this.btnFinish.Name = "btnFinish";
+            this.btnFinish.Size = new System.Drawing.Size(640, 36);
+            this.btnFinish.TabIndex = 2;
+            this.btnFinish.Click += new System.EventHandler(this.btnFinish_Click);
+            // 
+            // frmFillBlankExam
+            // 
+            this.ClientSize = new System.Drawing.Size(640, 480);
+            this.Controls.Add(this.panelItems);
+            this.Controls.Add(this.labTime);
+            this.Controls.Add(this.btnFinish);
+            this.MaximizeBox = false;
+            this.MinimizeBox = false;
+            this.Name = "frmFillBlankExam";
+            this.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen;
+            this.FormClosing += new System.Windows.Forms.FormClosingEventHandler(this.frmFillBlankExam_FormClosing);
+            this.FormClosed += new System.Windows.Forms.FormClosedEventHandler(this.frmFillBlankExam_FormClosed);
+            this.Shown += new System.EventHandler(this.frmFillBlankExam_Shown);
+            this.ResumeLayout(false);
+
+        }
+        #endregion
     }
 }

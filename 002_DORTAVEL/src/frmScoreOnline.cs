@@ -10,21 +10,18 @@ namespace DORTAVEL
     public class frmScoreOnline : baseForm
     {
         private readonly string sPageURL;
-        private readonly TextBox txtPage = new TextBox { Dock = DockStyle.Fill, Multiline = true, ReadOnly = true, ScrollBars = ScrollBars.Vertical };
+
+        private System.Windows.Forms.TextBox txtPage;
 
         public frmScoreOnline(string sURL)
         {
+            InitializeComponent();
             sPageURL = sURL;
             Text = modSystem.myResource.GetString("FORM_SkillExam", "BTN_CodeJudge");
-            StartPosition = FormStartPosition.CenterScreen;
-            Width = 800;
-            Height = 600;
-            Controls.Add(txtPage);
-            Shown += (s, e) => ShowPage();
         }
 
         /// <summary>Loads the page and shows its text.</summary>
-        private void ShowPage()
+        private void frmScoreOnline_Shown(object sender, EventArgs e)
         {
             try
             {
@@ -41,5 +38,36 @@ namespace DORTAVEL
                 txtPage.Text = ex.Message;
             }
         }
+
+        #region Windows Form 設計工具產生的程式碼
+        /// <summary>
+        /// 此為設計工具支援所需的方法 - 請勿使用程式碼編輯器修改這個方法的內容。
+        /// </summary>
+        private void InitializeComponent()
+        {
+            this.txtPage = new System.Windows.Forms.TextBox();
+            this.SuspendLayout();
+            // 
+            // txtPage
+            // 
+            this.txtPage.Dock = System.Windows.Forms.DockStyle.Fill;
+            this.txtPage.Multiline = true;
+            this.txtPage.Name = "txtPage";
+            this.txtPage.ReadOnly = true;
+            this.txtPage.ScrollBars = System.Windows.Forms.ScrollBars.Vertical;
+            this.txtPage.TabIndex = 0;
+            // 
+            // frmScoreOnline
+            // 
+            this.Size = new System.Drawing.Size(800, 600);
+            this.Controls.Add(this.txtPage);
+            this.Name = "frmScoreOnline";
+            this.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen;
+            this.Shown += new System.EventHandler(this.frmScoreOnline_Shown);
+            this.ResumeLayout(false);
+            this.PerformLayout();
+
+        }
+        #endregion
     }
 }

@@ -1,5 +1,4 @@
 using System;
-using System.Drawing;
 using System.Windows.Forms;
 
 namespace DORTAVEL
@@ -12,40 +11,36 @@ namespace DORTAVEL
     public class frmScoreSummary : baseForm
     {
         private readonly bool _bHaveError;
-        private readonly ListView lvScore = new ListView { Dock = DockStyle.Fill, View = View.Details, FullRowSelect = true, GridLines = true };
         private bool bCloseSystem = false;
+
+        private System.Windows.Forms.Label labTitle;
+        private System.Windows.Forms.ListView lvScore;
+        private System.Windows.Forms.Button btnOK;
 
         public frmScoreSummary(bool bHaveError)
         {
+            InitializeComponent();
             _bHaveError = bHaveError;
             SystemResource oSource = modSystem.myResource;
             Text = oSource.GetString("FORM_ScoreList", "FRM_TEXT");
-            StartPosition = FormStartPosition.CenterScreen;
-            ClientSize = new Size(480, 260);
-            MinimizeBox = false;
-            MaximizeBox = false;
-            Label labTitle = new Label
-            {
-                Dock = DockStyle.Top,
-                Height = 30,
-                TextAlign = ContentAlignment.MiddleCenter,
-                Text = string.Format(oSource.GetString("FORM_ScoreList", modSystem.myConfig.mTestVersion == 2 ? "LAB_LoginSingle" : "LAB_EXAMNO"), modSystem.examinee.ID) + "　" + modSystem.examinee.NAME
-            };
-            Button btnOK = new Button { Text = oSource.GetString("FORM_ScoreList", "BTN_OK"), Dock = DockStyle.Bottom, Height = 36 };
-            btnOK.Click += (s, e) =>
-            {
-                DialogResult = DialogResult.OK;
-                bCloseSystem = true;
-                Close();
-            };
+            labTitle.Text = string.Format(oSource.GetString("FORM_ScoreList", modSystem.myConfig.mTestVersion == 2 ? "LAB_LoginSingle" : "LAB_EXAMNO"), modSystem.examinee.ID) + "　" + modSystem.examinee.NAME;
+            btnOK.Text = oSource.GetString("FORM_ScoreList", "BTN_OK");
             lvScore.Columns.Add(oSource.GetString("FORM_ScoreList", "DGV_Column1"), 240);
             lvScore.Columns.Add(oSource.GetString("FORM_ScoreList", "DGV_Column4"), 200);
-            Controls.Add(lvScore);
-            Controls.Add(labTitle);
-            Controls.Add(btnOK);
-            AcceptButton = btnOK;
-            FormClosing += (s, e) => { if (!bCloseSystem && e.CloseReason == CloseReason.UserClosing) e.Cancel = true; };
             ShowScores();
+        }
+
+        private void btnOK_Click(object sender, EventArgs e)
+        {
+            DialogResult = DialogResult.OK;
+            bCloseSystem = true;
+            Close();
+        }
+
+        private void frmScoreSummary_FormClosing(object sender, FormClosingEventArgs e)
+        {
+            if (!bCloseSystem && e.CloseReason == CloseReason.UserClosing)
+                e.Cancel = true;
         }
 
         private void ShowScores()
@@ -81,5 +76,58 @@ namespace DORTAVEL
             if (_bHaveError)
                 lvScore.Items.Add(new ListViewItem(new[] { "", oSource.GetString("FORM_END", "MSG_UploadANSFailure") }));
         }
+
+        #region Windows Form 設計工具產生的程式碼
+        /// <summary>
+        /// 此為設計工具支援所需的方法 - 請勿使用程式碼編輯器修改這個方法的內容。
+        /// </summary>
+        private void InitializeComponent()
+        {
+            this.labTitle = new System.Windows.Forms.Label();
+            this.lvScore = new System.Windows.Forms.ListView();
+            this.btnOK = new System.Windows.Forms.Button();
+            this.SuspendLayout();
+            // 
+            // labTitle
+            // 
+            this.labTitle.Dock = System.Windows.Forms.DockStyle.Top;
+            this.labTitle.Name = "labTitle";
+            this.labTitle.Size = new System.Drawing.Size(480, 30);
+            this.labTitle.TabIndex = 0;
+            this.labTitle.TextAlign = System.Drawing.ContentAlignment.MiddleCenter;
+            // 
+            // lvScore
+            // 
+            this.lvScore.Dock = System.Windows.Forms.DockStyle.Fill;
+            this.lvScore.FullRowSelect = true;
+            this.lvScore.GridLines = true;
+            this.lvScore.Name = "lvScore";
+            this.lvScore.TabIndex = 1;
+            this.lvScore.View = System.Windows.Forms.View.Details;
+            // 
+            // btnOK
+            // 
+            this.btnOK.Dock = System.Windows.Forms.DockStyle.Bottom;
+            this.btnOK.Name = "btnOK";
+            this.btnOK.Size = new System.Drawing.Size(480, 36);
+            this.btnOK.TabIndex = 2;
+            this.btnOK.Click += new System.EventHandler(this.btnOK_Click);
+            // 
+            // frmScoreSummary
+            // 
+            this.AcceptButton = this.btnOK;
+            this.ClientSize = new System.Drawing.Size(480, 260);
+            this.Controls.Add(this.lvScore);
+            this.Controls.Add(this.labTitle);
+            this.Controls.Add(this.btnOK);
+            this.MaximizeBox = false;
+            this.MinimizeBox = false;
+            this.Name = "frmScoreSummary";
+            this.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen;
+            this.FormClosing += new System.Windows.Forms.FormClosingEventHandler(this.frmScoreSummary_FormClosing);
+            this.ResumeLayout(false);
+
+        }
+        #endregion
     }
 }

@@ -1,5 +1,4 @@
 using System;
-using System.Drawing;
 using System.Windows.Forms;
 
 namespace DORTAVEL
@@ -10,31 +9,32 @@ namespace DORTAVEL
     /// </summary>
     public class frmSkillExamNotice : baseForm
     {
-        private readonly Timer timerClose = new Timer();
-        private readonly Label labMessage;
         private int mLeftSec;
+
+        private System.ComponentModel.IContainer components = null;
+        private System.Windows.Forms.Timer timerClose;
+        private System.Windows.Forms.Label labMessage;
+        private System.Windows.Forms.Button btnOK;
 
         public frmSkillExamNotice()
         {
+            InitializeComponent();
             SystemResource oSource = modSystem.myResource;
             Text = string.Format(oSource.GetString("FORM_SkillExam", "FRM_TEXT"), modSystem.myConfig.sSkillString);
-            FormBorderStyle = FormBorderStyle.FixedDialog;
-            StartPosition = FormStartPosition.CenterScreen;
-            ControlBox = false;
-            TopMost = true;
-            ClientSize = new Size(420, 150);
-            labMessage = new Label { Left = 20, Top = 20, Width = 380, Height = 70, Font = new Font(Font.FontFamily, 12f) };
-            Button btnOK = new Button { Text = oSource.GetString("FORM_SkillExamNotice", "BTN_OK"), Left = 160, Top = 105, Width = 100, DialogResult = DialogResult.OK };
-            Controls.Add(labMessage);
-            Controls.Add(btnOK);
-            AcceptButton = btnOK;
+            btnOK.Text = oSource.GetString("FORM_SkillExamNotice", "BTN_OK");
 
             int.TryParse(modSystem.myConfig.sSKillNoticeTime, out mLeftSec);
             ShowMessage();
-            timerClose.Interval = 1000;
-            timerClose.Tick += timerClose_Tick;
-            Shown += (s, e) => timerClose.Start();
-            FormClosed += (s, e) => timerClose.Dispose();
+        }
+
+        private void frmSkillExamNotice_Shown(object sender, EventArgs e)
+        {
+            timerClose.Start();
+        }
+
+        private void frmSkillExamNotice_FormClosed(object sender, FormClosedEventArgs e)
+        {
+            timerClose.Dispose();
         }
 
         private void ShowMessage()
@@ -52,5 +52,68 @@ namespace DORTAVEL
                 DialogResult = DialogResult.OK;
             }
         }
+
+        /// <summary>
+        /// 清除任何使用中的資源。
+        /// </summary>
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing && (components != null))
+            {
+                components.Dispose();
+            }
+            base.Dispose(disposing);
+        }
+
+        #region Windows Form 設計工具產生的程式碼
+        /// <summary>
+        /// 此為設計工具支援所需的方法 - 請勿使用程式碼編輯器修改這個方法的內容。
+        /// </summary>
+        private void InitializeComponent()
+        {
+            this.components = new System.ComponentModel.Container();
+            this.timerClose = new System.Windows.Forms.Timer(this.components);
+            this.labMessage = new System.Windows.Forms.Label();
+            this.btnOK = new System.Windows.Forms.Button();
+            this.SuspendLayout();
+            // 
+            // timerClose
+            // 
+            this.timerClose.Interval = 1000;
+            this.timerClose.Tick += new System.EventHandler(this.timerClose_Tick);
+            // 
+            // labMessage
+            // 
+            this.labMessage.Font = new System.Drawing.Font(this.Font.FontFamily, 12F);
+            this.labMessage.Location = new System.Drawing.Point(20, 20);
+            this.labMessage.Name = "labMessage";
+            this.labMessage.Size = new System.Drawing.Size(380, 70);
+            this.labMessage.TabIndex = 0;
+            // 
+            // btnOK
+            // 
+            this.btnOK.DialogResult = System.Windows.Forms.DialogResult.OK;
+            this.btnOK.Location = new System.Drawing.Point(160, 105);
+            this.btnOK.Name = "btnOK";
+            this.btnOK.Size = new System.Drawing.Size(100, 23);
+            this.btnOK.TabIndex = 1;
+            // 
+            // frmSkillExamNotice
+            // 
+            this.AcceptButton = this.btnOK;
+            this.ClientSize = new System.Drawing.Size(420, 150);
+            this.ControlBox = false;
+            this.Controls.Add(this.labMessage);
+            this.Controls.Add(this.btnOK);
+            this.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog;
+            this.Name = "frmSkillExamNotice";
+            this.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen;
+            this.TopMost = true;
+            this.FormClosed += new System.Windows.Forms.FormClosedEventHandler(this.frmSkillExamNotice_FormClosed);
+            this.Shown += new System.EventHandler(this.frmSkillExamNotice_Shown);
+            this.ResumeLayout(false);
+
+        }
+        #endregion
     }
 }

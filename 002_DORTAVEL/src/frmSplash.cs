@@ -14,13 +14,8 @@ namespace DORTAVEL
     {
         public frmSplash()
         {
-            FormBorderStyle = FormBorderStyle.None;
-            StartPosition = FormStartPosition.Manual;
+            InitializeComponent();
             Bounds = Screen.PrimaryScreen.Bounds;
-            ShowInTaskbar = false;
-            BackColor = Color.White;
-            BackgroundImageLayout = ImageLayout.Stretch;
-            Shown += frmSplash_Shown;
         }
 
         /// <summary>Shows an image file as the background; a missing file leaves the background as it is.</summary>
@@ -61,7 +56,7 @@ namespace DORTAVEL
             }
             catch (Exception ex)
             {
-                modSystem.myLog?.WriteLog("frmSplash: fail to start : " + ex.Message);
+                modSystem.myLog.WriteLog("frmSplash: fail to start : " + ex.Message);
                 MessageBox.Show(ex.Message, "DORTAVEL", MessageBoxButtons.OK, MessageBoxIcon.Error);
                 Environment.Exit(1);
             }
@@ -85,5 +80,27 @@ namespace DORTAVEL
             }
             DialogResult = DialogResult.OK;
         }
+
+        #region Windows Form 設計工具產生的程式碼
+        /// <summary>
+        /// 此為設計工具支援所需的方法 - 請勿使用程式碼編輯器修改這個方法的內容。
+        /// </summary>
+        private void InitializeComponent()
+        {
+            this.SuspendLayout();
+            // 
+            // frmSplash
+            // 
+            this.BackColor = System.Drawing.Color.White;
+            this.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch;
+            this.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None;
+            this.Name = "frmSplash";
+            this.ShowInTaskbar = false;
+            this.StartPosition = System.Windows.Forms.FormStartPosition.Manual;
+            this.Shown += new System.EventHandler(this.frmSplash_Shown);
+            this.ResumeLayout(false);
+
+        }
+        #endregion
     }
 }

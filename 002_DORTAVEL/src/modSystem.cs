@@ -29,11 +29,6 @@ namespace DORTAVEL
         /// <summary>The statuses reported to the server, as Constant.ClientStatus numbers them.</summary>
         public enum emClientStatus
         {
-            Login = Constant.ClientStatus.Login,
-            ViewNotice = Constant.ClientStatus.ViewNotice,
-            Examing = Constant.ClientStatus.Examing,
-            EndSkillExam = Constant.ClientStatus.EndSkillExam,
-            SkillScoring = Constant.ClientStatus.SkillScoring,
             Finished = Constant.ClientStatus.Finished
         }
 
@@ -91,7 +86,7 @@ namespace DORTAVEL
             foreach (Process p in Process.GetProcesses().Where(p => IsProgram(p, sName)))
             {
                 try { p.Kill(); p.WaitForExit(5000); }
-                catch (Exception ex) { myLog?.WriteLog("StopProgram(" + sName + ") : " + ex.Message); }
+                catch (Exception ex) { myLog.WriteLog("StopProgram(" + sName + ") : " + ex.Message); }
             }
         }
 

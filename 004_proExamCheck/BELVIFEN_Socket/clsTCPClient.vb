@@ -48,24 +48,24 @@ Public Class clsTCPClient
             _colServer.Clear()
         End SyncLock
         Thread.VolatileWrite(_GetServerState, 0)
-        Dim t As New Thread(Sub()
-                                Dim found As New List(Of clsServer)
-                                Dim state As Integer = 1
-                                Try
-                                    For Each line In Request(sTimeServer, {"GETSERVER", ClientIP})
-                                        Dim f = line.Split(ControlChars.Tab)
-                                        If f.Length >= 2 Then found.Add(New clsServer With {.ServerIP = f(0), .ServerName = f(1)})
-                                    Next
-                                Catch ex As Exception
-                                    state = -1
-                                End Try
-                                SyncLock Me
-                                    _colServer = found
-                                End SyncLock
-                                Thread.VolatileWrite(_GetServerState, state)
-                            End Sub)
-        t.IsBackground = True
-        t.Start()
+        Dim objThread As New Thread(Sub()
+                                        Dim lvFound As New List(Of clsServer)
+                                        Dim iState As Integer = 1
+                                        Try
+                                            For Each sLine As String In Request(sTimeServer, {"GETSERVER", ClientIP})
+                                                Dim sFields() As String = sLine.Split(ControlChars.Tab)
+                                                If sFields.Length >= 2 Then lvFound.Add(New clsServer With {.ServerIP = sFields(0), .ServerName = sFields(1)})
+                                            Next
+                                        Catch ex As Exception
+                                            iState = -1
+                                        End Try
+                                        SyncLock Me
+                                            _colServer = lvFound
+                                        End SyncLock
+                                        Thread.VolatileWrite(_GetServerState, iState)
+                                    End Sub)
+        objThread.IsBackground = True
+        objThread.Start()
     End Sub
 
     ''' <summary>Asks the teacher machine whether the shares and files are ready for this user.</summary>
@@ -73,41 +73,41 @@ Public Class clsTCPClient
         SyncLock Me
             _ConnectResult = ""
         End SyncLock
-        Dim t As New Thread(Sub()
-                                Dim result As String
-                                Try
-                                    Dim lines = Request(objServer.ServerIP, {"CONNECT", ClientIP, sUser, sPass, String.Join(";", sDirectory), String.Join(";", sFile)})
-                                    result = If(lines.Count > 0 AndAlso lines(0) <> "", lines(0), "：教師機沒有回應")
-                                Catch ex As Exception
-                                    result = "：無法連線(" & ex.Message & ")"
-                                End Try
-                                SyncLock Me
-                                    _ConnectResult = result
-                                End SyncLock
-                            End Sub)
-        t.IsBackground = True
-        t.Start()
+        Dim objThread As New Thread(Sub()
+                                        Dim sResult As String
+                                        Try
+                                            Dim lvLines As List(Of String) = Request(objServer.ServerIP, {"CONNECT", ClientIP, sUser, sPass, String.Join(";", sDirectory), String.Join(";", sFile)})
+                                            sResult = If(lvLines.Count > 0 AndAlso lvLines(0) <> "", lvLines(0), "：教師機沒有回應")
+                                        Catch ex As Exception
+                                            sResult = "：無法連線(" & ex.Message & ")"
+                                        End Try
+                                        SyncLock Me
+                                            _ConnectResult = sResult
+                                        End SyncLock
+                                    End Sub)
+        objThread.IsBackground = True
+        objThread.Start()
     End Sub
 
     ''' <summary>Sends one request and returns the answer lines; throws when the server is not reached in time.</summary>
-    Private Function Request(ByVal sHost As String, ByVal fields() As String) As List(Of String)
-        Dim lines As New List(Of String)
-        Using client As New TcpClient()
-            Dim ar = client.BeginConnect(sHost, ServerPort, Nothing, Nothing)
-            If Not ar.AsyncWaitHandle.WaitOne(mTimeoutSec * 1000) Then Throw New TimeoutException("連線逾時")
-            client.EndConnect(ar)
-            client.ReceiveTimeout = mTimeoutSec * 1000
-            Dim stream = client.GetStream()
-            Dim writer As New StreamWriter(stream, New Text.UTF8Encoding(False))
-            writer.Write(String.Join(ControlChars.Tab, fields) & vbLf)
-            writer.Flush()
-            Dim reader As New StreamReader(stream, Text.Encoding.UTF8)
-            Dim line = reader.ReadLine()
-            While line IsNot Nothing
-                lines.Add(line)
-                line = reader.ReadLine()
+    Private Function Request(ByVal sHost As String, ByVal sFields() As String) As List(Of String)
+        Dim lvLines As New List(Of String)
+        Using objClient As New TcpClient()
+            Dim objConnect As IAsyncResult = objClient.BeginConnect(sHost, ServerPort, Nothing, Nothing)
+            If Not objConnect.AsyncWaitHandle.WaitOne(mTimeoutSec * 1000) Then Throw New TimeoutException("連線逾時")
+            objClient.EndConnect(objConnect)
+            objClient.ReceiveTimeout = mTimeoutSec * 1000
+            Dim objStream As NetworkStream = objClient.GetStream()
+            Dim objWriter As New StreamWriter(objStream, New Text.UTF8Encoding(False))
+            objWriter.Write(String.Join(ControlChars.Tab, sFields) & vbLf)
+            objWriter.Flush()
+            Dim objReader As New StreamReader(objStream, Text.Encoding.UTF8)
+            Dim sLine As String = objReader.ReadLine()
+            While sLine IsNot Nothing
+                lvLines.Add(sLine)
+                sLine = objReader.ReadLine()
             End While
         End Using
-        Return lines
+        Return lvLines
     End Function
 End Class

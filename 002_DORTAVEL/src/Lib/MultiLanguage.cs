@@ -27,7 +27,8 @@ namespace CSF.MultiLanguage
                 XmlDocument doc = new XmlDocument();
                 doc.Load(sFile);
                 string sLanguage = doc.DocumentElement.GetAttribute("name");
-                if (!packages.TryGetValue(sLanguage, out Dictionary<string, string> package))
+                Dictionary<string, string> package;
+                if (!packages.TryGetValue(sLanguage, out package))
                     packages[sLanguage] = package = new Dictionary<string, string>();
                 foreach (XmlElement section in doc.DocumentElement.SelectNodes("Section"))
                     foreach (XmlElement text in section.SelectNodes("Text"))
@@ -37,7 +38,8 @@ namespace CSF.MultiLanguage
 
         public Dictionary<string, string> GetPackage(string sLanguage)
         {
-            return packages.TryGetValue(sLanguage, out Dictionary<string, string> package) ? package : null;
+            Dictionary<string, string> package;
+            return packages.TryGetValue(sLanguage, out package) ? package : null;
         }
     }
 
@@ -51,19 +53,20 @@ namespace CSF.MultiLanguage
             source = oSource;
         }
 
-        public string CurrentLanguage { get; private set; }
-
         /// <summary>Switches to a language the source holds; throws when it holds none for it.</summary>
         public void SetCurrentLanguage(string sLanguage)
         {
-            current = source.GetPackage(sLanguage) ?? throw new Exception("No language package for " + sLanguage);
-            CurrentLanguage = sLanguage;
+            Dictionary<string, string> package = source.GetPackage(sLanguage);
+            if (package == null)
+                throw new Exception("No language package for " + sLanguage);
+            current = package;
         }
 
         /// <summary>The text of a section's key in the current language, or null.</summary>
         public string GetText(string sSection, string sKey)
         {
-            return current.TryGetValue(sSection + "/" + sKey, out string sText) ? sText : null;
+            string sText;
+            return current.TryGetValue(sSection + "/" + sKey, out sText) ? sText : null;
         }
     }
 }

@@ -61,7 +61,8 @@ namespace SYSAZAFunctions.DB
 
         public void CloseConnection()
         {
-            oConnection?.Close();
+            if (oConnection != null)
+                oConnection.Close();
             oConnection = null;
         }
     }

@@ -19,7 +19,7 @@ namespace SYSAZAFunctions
             foreach (string sFile in Directory.GetFiles(sSource))
             {
                 File.Copy(sFile, Path.Combine(sTarget, Path.GetFileName(sFile)), true);
-                oLog?.WriteLog("CopyFolder : " + sFile + " to " + sTarget);
+                oLog.WriteLog("CopyFolder : " + sFile + " to " + sTarget);
             }
             foreach (string sDir in Directory.GetDirectories(sSource))
                 CopyFolder(sDir, Path.Combine(sTarget, Path.GetFileName(sDir)), oLog);

@@ -24,7 +24,10 @@ namespace NetworkExam.WebAPI
 
         private static readonly JavaScriptSerializer oJson = new JavaScriptSerializer { MaxJsonLength = int.MaxValue };
 
-        private static string Q(string sValue) => Uri.EscapeDataString(sValue ?? "");
+        private static string Q(string sValue)
+        {
+            return Uri.EscapeDataString(sValue ?? "");
+        }
 
         private static WebClient NewClient()
         {
@@ -67,9 +70,15 @@ namespace NetworkExam.WebAPI
         }
 
         /// <summary>Whether the server lets examinees log in now.</summary>
-        public static bool IsLoginAvailable(string sUrl) => Get<bool>(sUrl);
+        public static bool IsLoginAvailable(string sUrl)
+        {
+            return Get<bool>(sUrl);
+        }
 
-        public static void ReportClientStatus(string sUrl, ClientStatusFilter oFilter) => Post(sUrl, oFilter);
+        public static void ReportClientStatus(string sUrl, ClientStatusFilter oFilter)
+        {
+            Post(sUrl, oFilter);
+        }
 
         public static Examinee ExamineeLogin(string sUrl, LoginFilter oFilter, out int mResultCode)
         {
@@ -78,9 +87,15 @@ namespace NetworkExam.WebAPI
             return oResult.Examinee;
         }
 
-        public static string GetExamWorkerPWD(string sUrl) => Get<string>(sUrl);
+        public static string GetExamWorkerPWD(string sUrl)
+        {
+            return Get<string>(sUrl);
+        }
 
-        public static void UploadCheckLog(string sUrl, ClientCheckFilter oFilter) => Post(sUrl, oFilter);
+        public static void UploadCheckLog(string sUrl, ClientCheckFilter oFilter)
+        {
+            Post(sUrl, oFilter);
+        }
 
         /// <summary>Sends the log file itself, stored by the server as sRemoteFileName.</summary>
         public static void UploadCheckLogAsync(string sUrl, string sLocalFile, string sRemoteFileName, string sClientVersion)
@@ -89,17 +104,35 @@ namespace NetworkExam.WebAPI
                 client.UploadData(sUrl + "?FileName=" + Q(sRemoteFileName) + "&ClientVersion=" + Q(sClientVersion), "POST", System.IO.File.ReadAllBytes(sLocalFile));
         }
 
-        public static bool IsLastSCRExisted(string sUrl, UploadANSFilter oFilter) => Post<bool>(sUrl, oFilter);
+        public static bool IsLastSCRExisted(string sUrl, UploadANSFilter oFilter)
+        {
+            return Post<bool>(sUrl, oFilter);
+        }
 
-        public static string GetExamSkillTBList(string sUrl) => Get<string>(sUrl);
+        public static string GetExamSkillTBList(string sUrl)
+        {
+            return Get<string>(sUrl);
+        }
 
-        public static List<SELANS> GetSCRSELANS(string sUrl, ExamDataFilter oFilter) => Post<List<SELANS>>(sUrl, oFilter);
+        public static List<SELANS> GetSCRSELANS(string sUrl, ExamDataFilter oFilter)
+        {
+            return Post<List<SELANS>>(sUrl, oFilter);
+        }
 
-        public static List<APANS> GetSCRAPANS(string sUrl, ExamDataFilter oFilter) => Post<List<APANS>>(sUrl, oFilter);
+        public static List<APANS> GetSCRAPANS(string sUrl, ExamDataFilter oFilter)
+        {
+            return Post<List<APANS>>(sUrl, oFilter);
+        }
 
-        public static List<CSFAP> GetCSFAP(string sUrl, ExamDataFilter oFilter) => Post<List<CSFAP>>(sUrl, oFilter);
+        public static List<CSFAP> GetCSFAP(string sUrl, ExamDataFilter oFilter)
+        {
+            return Post<List<CSFAP>>(sUrl, oFilter);
+        }
 
-        public static List<CSFSEL> GetCSFSEL(string sUrl, ExamDataFilter oFilter) => Post<List<CSFSEL>>(sUrl, oFilter);
+        public static List<CSFSEL> GetCSFSEL(string sUrl, ExamDataFilter oFilter)
+        {
+            return Post<List<CSFSEL>>(sUrl, oFilter);
+        }
 
         /// <summary>Pushes a file: the body is the file, the query string the filter.</summary>
         public static void UploadFileAsync(string sUrl, UploadANSFilter oFilter, string sLocalFile)
@@ -112,22 +145,49 @@ namespace NetworkExam.WebAPI
         }
 
         /// <summary>The server pulls the report from oFilter.SourcePath.</summary>
-        public static void UploadScoreReport(string sUrl, UploadANSFilter oFilter) => Post(sUrl, oFilter);
+        public static void UploadScoreReport(string sUrl, UploadANSFilter oFilter)
+        {
+            Post(sUrl, oFilter);
+        }
 
-        public static void UploadDATFile(string sUrl, UploadANSFilter oFilter) => Post(sUrl, oFilter);
+        public static void UploadDATFile(string sUrl, UploadANSFilter oFilter)
+        {
+            Post(sUrl, oFilter);
+        }
 
-        public static void UploadANSFile(string sUrl, UploadANSFilter oFilter) => Post(sUrl, oFilter);
+        public static void UploadANSFile(string sUrl, UploadANSFilter oFilter)
+        {
+            Post(sUrl, oFilter);
+        }
 
-        public static void UploadOAANS(string sUrl, UploadANSFilter oFilter) => Post(sUrl, oFilter);
+        public static void UploadOAANS(string sUrl, UploadANSFilter oFilter)
+        {
+            Post(sUrl, oFilter);
+        }
 
-        public static void UploadAPANS(string sUrl, ExamDataFilter oFilter) => Post(sUrl, oFilter);
+        public static void UploadAPANS(string sUrl, ExamDataFilter oFilter)
+        {
+            Post(sUrl, oFilter);
+        }
 
-        public static void UploadSELANS(string sUrl, ExamDataFilter oFilter) => Post(sUrl, oFilter);
+        public static void UploadSELANS(string sUrl, ExamDataFilter oFilter)
+        {
+            Post(sUrl, oFilter);
+        }
 
-        public static void UploadSCORE(string sUrl, ExamDataFilter oFilter) => Post(sUrl, oFilter);
+        public static void UploadSCORE(string sUrl, ExamDataFilter oFilter)
+        {
+            Post(sUrl, oFilter);
+        }
 
-        public static bool HaveUpdateFile(string sUrl) => Get<bool>(sUrl);
+        public static bool HaveUpdateFile(string sUrl)
+        {
+            return Get<bool>(sUrl);
+        }
 
-        public static void FilesUpdated(string sUrl, clsMessage oMessage) => Post(sUrl, oMessage);
+        public static void FilesUpdated(string sUrl, clsMessage oMessage)
+        {
+            Post(sUrl, oMessage);
+        }
     }
 }
