@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Linq;
 using System.Reflection;
 using DortaVelCommon;
 
@@ -27,9 +28,22 @@ namespace CsTests
             }
             domain.SetData("failure", null);
             domain.DoCallBack(new Body { Test = body }.Call);
+            domain.DoCallBack(StopTools);
             if (domain.GetData("failure") is string failure)
                 throw new Xunit.Sdk.XunitException(failure);
         }
+
+        /// <summary>In the client domain: stops the lock-down tool and the security proxy a login started.</summary>
+        static void StopTools()
+        {
+            if (DORTAVEL.modSystem.myConfig == null) return;
+            DORTAVEL.modSystem.DoProtect(false, "");
+            DORTAVEL.modSystem.SetProxy(false);
+        }
+
+        /// <summary>The running processes whose command line names this program.</summary>
+        public static System.Diagnostics.Process[] Processes(string sProgram) =>
+            System.Diagnostics.Process.GetProcesses().Where(p => { try { return File.ReadAllText("/proc/" + p.Id + "/cmdline").Contains(sProgram); } catch (Exception) { return false; } }).ToArray();
 
         /// <summary>Carries a test body into the client domain and its failure, as text, back out.</summary>
         [Serializable]
@@ -122,6 +136,9 @@ namespace CsTests
             /// <summary>Run with each message before it is answered.</summary>
             public Action<string> OnMessage;
 
+            /// <summary>When set, run on the UI thread with each open form of the given types instead of closing it.</summary>
+            public Action<System.Windows.Forms.Form> OnForm;
+
             public Dialogs(System.Windows.Forms.DialogResult answer, params Type[] closeForms)
             {
                 timer = new System.Threading.Timer(_ =>
@@ -138,7 +155,11 @@ namespace CsTests
                             lock (Seen) Seen.Add(text);
                             OnMessage?.Invoke(text);
                         }
-                        f.BeginInvoke((System.Windows.Forms.MethodInvoker)(() => f.DialogResult = box ? answer : System.Windows.Forms.DialogResult.OK));
+                        f.BeginInvoke((System.Windows.Forms.MethodInvoker)(() =>
+                        {
+                            if (box || OnForm == null) f.DialogResult = box ? answer : System.Windows.Forms.DialogResult.OK;
+                            else if (f.Visible) OnForm(f);
+                        }));
                     }
                 }, null, 300, 300);
             }

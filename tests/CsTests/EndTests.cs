@@ -54,13 +54,21 @@ namespace CsTests
         }
 
         [Fact]
-        public void TheScoreSummaryShowsEachPartAndTheTotal() => Run(Summary);
+        public void TheResultButtonShowsTheScoreSummaryWhenTheSettingsAskForIt() => Run(Summary);
 
         static void Summary()
         {
             Sitting("2", "3", "4", "1", "");
-            var summary = new frmScoreSummary(false);
-            var rows = Field<ListView>(summary, "lvScore").Items.Cast<ListViewItem>().Select(i => i.SubItems[0].Text + "=" + i.SubItems[1].Text);
+            PrepareIni("TQC/ShowScoreSummary=YES");
+            var end = new frmEnd(false);
+            string[] rows = null;
+            using (new Dialogs(DialogResult.OK, typeof(frmScoreSummary)) { OnForm = f =>
+            {
+                rows = Field<ListView>(f, "lvScore").Items.Cast<ListViewItem>().Select(i => i.SubItems[0].Text + "=" + i.SubItems[1].Text).ToArray();
+                Handler(f, "btnOK_Click");
+            } })
+                Handler(end, "btnViewScore_Click");
+            Field<System.Threading.Timer>(end, "TimerWork")?.Dispose();
             Assert.Equal(new[] { "學科=80", "術科=20", "總分=100 (合格)" }, rows);
         }
 

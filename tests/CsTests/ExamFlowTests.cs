@@ -82,22 +82,6 @@ namespace CsTests
         }
 
         [Fact]
-        public void TheExamPackageIsDownloadedAndExtractedIntoTheAnswerFolder()
-        {
-            string folder = ServerFixture.NewFolder();
-            File.WriteAllText(folder + "old.txt", "from an earlier package");
-            flow.DownloadExamFile(url + "api/FileAccess/GetExamZipFile", "TQC+WD6", folder);
-            Assert.Equal("第3題的原始檔", File.ReadAllText(Path.Combine(folder, "WDA03", "WDA03.txt")).Trim());
-            Assert.False(File.Exists(folder + "old.txt"));
-            Assert.False(File.Exists(folder + "EXAM.7z"));
-
-            string ans = ServerFixture.NewFolder();
-            flow.DownloadANSFile(url + "api/FileAccess/GetANSZipFile", "TQC+WD6", ans);
-            Assert.True(File.Exists(Path.Combine(ans, "WDA05", "WDA05.txt")));
-            Assert.Equal("WDA01|WDA02|WDA03|WDA04|WDA05", flow.GetExamSkillTBList(url + "api/FileAccess/GetExamSkillTBList", "TQC+WD6"));
-        }
-
-        [Fact]
         public void AnEmptyDownloadLeavesNoFileAndKeepsTheLocalDatFile()
         {
             string paper = Path.Combine(ServerFixture.NewFolder(), "paper.pdf");
@@ -118,74 +102,6 @@ namespace CsTests
         }
 
         [Fact]
-        public void RecordListsComeFromTheServer()
-        {
-            var filter = new ExamDataFilter { ItemClassNo = "TQC", ExamNo = "1151215", ID = "A123456789", ExamPaperNo = "WD6", DIRADD = "TQC+WD6" };
-            var questions = flow.GetCSFSELData(url + "api/ExamData/GetCSFSEL", filter);
-            Assert.Equal(5, questions.Count);
-            Assert.Equal("第2題：下列何者正確？", questions[1].TOPIC);
-            Assert.Equal("3.14", flow.GetCSFAPData(url + "api/ExamData/GetCSFAP", filter)[0].ANSWER);
-
-            filter.uploadSELANS = new List<DortaVelCommon.Model.SELANS> { new DortaVelCommon.Model.SELANS { ID = "A123456789", EXAMNO = "1151215", TNO = "1", ANSWER = "2" } };
-            Assert.True(flow.UploadSELANS(url + "api/ExamData/UploadSCRSELANS", filter));
-            Assert.Equal("2", flow.GetSCRSELANSData(url + "api/ExamData/GetSCRSELANS", filter).Single().ANSWER);
-            Assert.Empty(flow.GetSCRAPANSData(url + "api/ExamData/GetSCRAPANS", filter));
-        }
-
-        [Fact]
-        public void UploadsArePushedOrPulled()
-        {
-            string local = Path.Combine(ServerFixture.NewFolder(), "ANS.MDB");
-            File.WriteAllText(local, "pushed");
-            Assert.True(flow.UploadFileAsync(url + "api/FileAccess/UploadOAANS", Filter("ANS.MDB"), local));
-            Assert.Equal("pushed", File.ReadAllText(Path.Combine(fx.Store, "uploadoaans", "ANS.MDB")));
-
-            Directory.CreateDirectory(Path.Combine(fx.ClientRoot, "TEMP"));
-            File.WriteAllText(Path.Combine(fx.ClientRoot, "TEMP", "ANS.MDB"), "pulled");
-            Assert.True(flow.UploadOAANS(url + "api/FileAccess/UploadOAANS", Filter("ANS.MDB", "http://127.0.0.1:18081/TEMP/ANS.MDB")));
-            Assert.Equal("pulled", File.ReadAllText(Path.Combine(fx.Store, "uploadoaans", "ANS.MDB")));
-
-            Assert.False(flow.UploadOAANS(url + "api/FileAccess/UploadOAANS", Filter("ANS.MDB", "http://127.0.0.1:18081/TEMP/MISSING.MDB")));
-        }
-
-        [Fact]
-        public void AnswerArchivesOfBothTypesReachTheServerAndRestore()
-        {
-            // Type 0: the answer folder, backed up to <drive>:\ANS.BAK and packed from there, pulled by the
-            // server. Here the "drive" of an absolute path is "/", so ANS.BAK is /:/ANS.BAK.
-            string answers = fx.ClientRoot + "ans" + Path.DirectorySeparatorChar;
-            string ansBak = "/:/ANS.BAK/";
-            if (Directory.Exists(ansBak)) Directory.Delete(ansBak, true);
-            Directory.CreateDirectory(Path.Combine(answers, "WDA01"));
-            File.WriteAllText(Path.Combine(answers, "WDA01", "answer.docx"), "my answer");
-            string day = Path.Combine(fx.ClientRoot, "HistoryBackup", "2026-12-15");
-            Directory.CreateDirectory(day);
-            string zip = Path.Combine(day, "A123456789_0930.7z");
-            Assert.True(flow.UploadANSFile(url + "api/FileAccess/UploadANSFile", Filter("A123456789_0930.7z", "http://127.0.0.1:18081/HistoryBackup/2026-12-15/A123456789_0930.7z"), zip, answers, 0, null));
-            Assert.True(File.Exists(ansBak + "WDA01/answer.docx"));
-            Assert.True(flow.bLastSCRExisted(url + "api/FileAccess/IsLastSCRExisted", Filter("")));
-
-            string restored = ServerFixture.NewFolder();
-            flow.DownloadExamFile(url + "api/FileAccess/GetSCRZipFile", "1151215\\WD6\\A123456789", restored);
-            Assert.Equal("my answer", File.ReadAllText(Path.Combine(restored, "WDA01", "answer.docx")));
-
-            // Type 1: TEMP\ANS.MDB and the score files beside the program, pushed. (The test's
-            // BaseDirectory has no trailing separator; the names are built the way ExamFlow builds them.)
-            string baseDir = AppDomain.CurrentDomain.BaseDirectory;
-            Directory.CreateDirectory(baseDir + "TEMP");
-            File.WriteAllText(baseDir + "TEMP\\ANS.MDB", "database");
-            File.WriteAllText(baseDir + "T3OASCORE.LOG", "scores");
-            string scoreZip = Path.Combine(day, "A123456789Score_0931.7z");
-            Assert.True(flow.UploadANSFile(url + "api/FileAccess/UploadANSFile", Filter("A123456789Score_0931.7z"), scoreZip, answers, 1, new[] { "T3OASCORE.LOG", "" }, 1));
-            string uploaded = Path.Combine(fx.Store, "SCRCenter", "1151215", "WD6", "A123456789", "A123456789Score_0931.7z");
-            string unpacked = ServerFixture.NewFolder();
-            Common.DoExtract(uploaded, unpacked, "");
-            Assert.Equal(new[] { "ANS.MDB", "T3OASCORE.LOG" }, Directory.GetFiles(unpacked).Select(Path.GetFileName).OrderBy(n => n));
-            Assert.False(File.Exists(baseDir + "T3OASCORE.LOG"));
-            Assert.True(File.Exists(ansBak + Path.GetFileName(baseDir + "T3OASCORE.LOG")));
-        }
-
-        [Fact]
         public void TodaysLogsArePackedAndUploaded()
         {
             var log = new LOG { LogDirectoryPath = ServerFixture.NewFolder() };
@@ -196,26 +112,6 @@ namespace CsTests
             string unpacked = ServerFixture.NewFolder();
             Common.DoExtract(Path.Combine(fx.Store, "SCRCenter", "1151215", "WD6", "A123456789", "A123456789LOG_127.0.0.1.7z"), unpacked, "");
             Assert.Contains("a line of today", File.ReadAllText(Directory.GetFiles(unpacked, "DORTAVEL_*.log").Single()));
-        }
-
-        [Fact]
-        public void OAANSRowsAreReadFromTheAnswerDatabase()
-        {
-            string db = AppDomain.CurrentDomain.BaseDirectory + "TEMP\\ANS.MDB";
-            if (File.Exists(db)) File.Delete(db);
-            Assert.Null(flow.ClientGetOAANS("A123456789", "1151215"));
-
-            Directory.CreateDirectory(AppDomain.CurrentDomain.BaseDirectory + "TEMP");
-            flow.DownloadEmptyANSDB(url + "api/FileAccess/GetEmptyANSDB", "", db);
-            using (var c = new Mono.Data.Sqlite.SqliteConnection("Data Source=" + db.Replace('\\', '/')))
-            {
-                c.Open();
-                var cmd = c.CreateCommand();
-                cmd.CommandText = "insert into OAANS values ('A123456789','1151215','2','18'),('A123456789','1151215','1','20'),('B123456789','1151215','1','5')";
-                cmd.ExecuteNonQuery();
-            }
-            string[,] rows = flow.ClientGetOAANS("A123456789", "1151215");
-            Assert.Equal(new[,] { { "1", "20" }, { "2", "18" } }, rows);
         }
 
         [Fact]

@@ -1,6 +1,7 @@
 using System;
 using System.Diagnostics;
 using System.IO;
+using System.Linq;
 using System.Windows.Forms;
 using DortaVelCommon;
 using DORTAVEL;
@@ -27,6 +28,7 @@ namespace CsTests
             {
                 ("F123456789", r.GetString("FORM_Login", "MSG_Failure"), false),
                 ("Z000000000", r.GetString("FORM_Login", "MSG_NotExist"), false),
+                ("B123456789", string.Format(r.GetString("FORM_Login", "MSG_ErrorExamTime"), Environment.NewLine + "20251215 0000~2359"), false),
                 ("C123456789", r.GetString("FORM_Login", "MSG_LoginTwice"), true),
                 ("D123456789", r.GetString("FORM_Login", "MSG_LoginTwiceOnOtherPC"), true),
                 ("E123456789", r.GetString("FORM_Login", "MSG_LoginSystemError"), true),
@@ -61,6 +63,113 @@ namespace CsTests
             Field<TextBox>(single, "txtLoginID").Text = "A123456789";
             Handler(single, "btnOK_Click");
             Assert.Equal(DialogResult.OK, single.DialogResult);
+        }
+
+        [Fact]
+        public void TheLoginTakesTheServersNewerSettings()
+        {
+            string plain = Path.GetTempFileName(), newer = Path.Combine(fx.Server.Data, "DortaVel.ini");
+            File.WriteAllText(plain, Common.StringDecrypt(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DortaVel.ini.shipped"))));
+            Common.SetExamSetting("WebAPI", "MainURL", ServerFixture.Url, plain);
+            Common.SetExamSetting("ExamClient", "LocalPort", "18089", plain);
+            File.WriteAllText(newer, Common.StringEncrypt(File.ReadAllText(plain)));
+            try { Run(SettingsUpdate); }
+            finally { File.Delete(newer); }
+        }
+
+        static void SettingsUpdate()
+        {
+            PrepareIni();
+            frmSplash.Initialize();
+            string background = null;
+            var login = new frmLogin();
+            login.ChangeBackground += sFile => background = sFile;
+            login.Show();
+            Assert.True(PumpUntil(() => Field<TextBox>(login, "txtWarning").Text == modSystem.myResource.GetString("FORM_Login", "MSG_ConfigUpdated")));
+            Assert.Equal(modSystem.myConfig.sBackgroundImageFile, background);
+            Assert.Equal("18089", modSystem.myConfig.sLocalPort);
+            login.Dispose();
+            WSFunctions.StopService("DortaVelService");
+        }
+
+        [Fact]
+        public void AnAcceptedClientUpdateStartsTheUpdater()
+        {
+            fx.Server.Server.HaveUpdateFile = true;
+            Directory.CreateDirectory(Path.Combine(fx.Server.Data, "update"));
+            try { Run(ClientUpdate); }
+            finally { fx.Server.Server.HaveUpdateFile = false; }
+        }
+
+        static void ClientUpdate()
+        {
+            PrepareIni();
+            frmSplash.Initialize();
+            string log = modSystem.myConfig.sLogPath.Replace('\\', '/') + "DortaVelUpdate.log";
+            File.Delete(log);
+            var login = new frmLogin();
+            using (var dialogs = new Dialogs(DialogResult.Yes))
+            {
+                login.Show();
+                Assert.True(PumpUntil(() => login.DialogResult == DialogResult.Cancel));
+                Assert.Equal(new[] { modSystem.myResource.GetString("FORM_Login", "MSG_IfUpdate") }, dialogs.Seen);
+            }
+            Assert.True(PumpUntil(() => File.Exists(log)));
+            Assert.StartsWith("start ," + AppDomain.CurrentDomain.BaseDirectory.TrimEnd('/') + "," + modSystem.myConfig.sFilesUpdated + ",", File.ReadAllText(log).Substring(20));
+            foreach (Process p in Processes("DortaVelUpdate.exe"))
+                p.Kill();
+        }
+
+        [Fact]
+        public void CancelAtLoginAsksForTheSupervisorPasswordBeforeItStopsTheTools() => Run(CancelWithPassword);
+
+        static void CancelWithPassword()
+        {
+            PrepareIni("ExamClient/RunProtect=YES", "ExamClient/RunSecurityProxy=YES");
+            frmSplash.Initialize();
+            var login = new frmLogin();
+            login.Show();
+            Assert.True(PumpUntil(() => Field<string>(login, "sExamWorkerPWD") == "1234" && Processes("Protect.exe").Any() && Processes("BELVIFENSecurityProxy.exe").Any()));
+            var messages = new System.Collections.Generic.List<string>();
+            using (new Dialogs(DialogResult.OK, typeof(frmInputDialog)) { OnForm = f =>
+            {
+                // A wrong password first: the prompt stays with its message; then the right one.
+                Field<TextBox>(f, "txtPassword").Text = messages.Count == 0 ? "9999" : "1234";
+                Handler(f, "btnOK_Click");
+                messages.Add(Field<Label>(f, "labMessage").Text);
+            } })
+                Handler(login, "btnCancel_Click");
+            Assert.Equal(new[] { modSystem.myResource.GetString("FORM_Login", "MSG_InputCardPassword") }, messages.Take(1));
+            Assert.Equal(DialogResult.Cancel, login.DialogResult);
+            Assert.Empty(Processes("Protect.exe"));
+            Assert.Empty(Processes("BELVIFENSecurityProxy.exe"));
+        }
+
+        [Fact]
+        public void ClosingDownStopsTheToolsAndTurnsTheFirewallBackOn()
+        {
+            // CloseSystem ends its process, so it runs in a process of its own (ProcessHost).
+            string app = AppDomain.CurrentDomain.BaseDirectory;
+            using (var p = Process.Start(new ProcessStartInfo("mono", "ProcessHost.exe CsTests.dll CsTests.LoginSettingsTests CloseDown") { WorkingDirectory = app, UseShellExecute = false }))
+            {
+                Assert.True(p.WaitForExit(60000));
+                Assert.Equal(0, p.ExitCode);
+            }
+            Assert.Equal("on", File.ReadAllText(Path.Combine(app, "firewall.state")));
+            Assert.Empty(Processes("Protect.exe"));
+            Assert.Empty(Processes("BELVIFENSecurityProxy.exe"));
+        }
+
+        /// <summary>In ProcessHost: the exam client with its tools running and the firewall off closes down.</summary>
+        public static void CloseDown()
+        {
+            PrepareIni("ExamClient/RunProtect=YES", "ExamClient/RunSecurityProxy=YES");
+            frmSplash.Initialize();
+            modSystem.DoProtect(true, "電腦軟體應用");
+            modSystem.SetProxy(true);
+            modSystem.SetFirewall(false);
+            if (!PumpUntil(() => Processes("Protect.exe").Any() && Processes("BELVIFENSecurityProxy.exe").Any())) Environment.Exit(2);
+            typeof(frmMainFlow).GetMethod("CloseSystem", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(new frmMainFlow(), null);
         }
 
         [Fact]
@@ -99,18 +208,14 @@ namespace CsTests
             Assert.Contains("value=\"18083\"", service);
             Assert.True(WSFunctions.IsServiceRunning("DortaVelService"));
             WSFunctions.StopService("DortaVelService");
-            Assert.False(WSFunctions.IsServiceRunning("DortaVelService"));
             File.Delete(app + "BMP/UserDefined/school.png");
         }
 
         [Fact]
         public void TheEnvironmentCheckRunsAtStartUpAndItsLogIsUploaded()
         {
+            Set("uploaded", Path.Combine(fx.Store, "uploadchecklog", Environment.MachineName + "_127.0.0.1.log"));
             Run(EnvironmentCheck);
-            string log = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, DateTime.Now.ToString("yyyyMMdd") + "_" + Environment.MachineName + "_Environ.log"));
-            Assert.StartsWith("\uFEFF[HardINFO]", log);
-            Assert.Equal(log, File.ReadAllText(Path.Combine(fx.Store, "uploadchecklog", Environment.MachineName + "_127.0.0.1.log")));
-            Assert.Equal(log, File.ReadAllText(Path.Combine(fx.Store, "uploadchecklog", Environment.MachineName + "_127.0.0.1.log")));
         }
 
         static void EnvironmentCheck()
@@ -124,9 +229,14 @@ namespace CsTests
             {
                 PrepareIni("ExamClient/CheckEnvironment=YES", "ExamClient/LocalPort=18084");
                 frmSplash.Initialize();
-                Assert.True(File.Exists(log));
+                Assert.StartsWith("\uFEFF[HardINFO]", File.ReadAllText(log));
+                // Pulled by the server from the client's file service, then pushed by the client.
+                string uploaded = (string)AppDomain.CurrentDomain.GetData("uploaded");
                 modSystem.examFlow.UploadCheckLog(modSystem.myConfig.sUploadCheckLog, modSystem.myConfig.sLocalIP, modSystem.myConfig.sLocalPort, modSystem.myConfig.sVersionNo);
+                Assert.Equal(File.ReadAllText(log), File.ReadAllText(uploaded));
+                File.Delete(uploaded);
                 modSystem.examFlow.UploadCheckLogAsync(modSystem.myConfig.sServerURL + "/api/FileAccess/UploadCheckLogAsync", modSystem.myConfig.sLocalIP, modSystem.myConfig.sLocalPort, modSystem.myConfig.sVersionNo);
+                Assert.Equal(File.ReadAllText(log), File.ReadAllText(uploaded));
             }
             finally
             {

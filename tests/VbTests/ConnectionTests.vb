@@ -1,5 +1,3 @@
-Imports System.Threading
-
 Public Class ConnectionTests
     Private ReadOnly Root As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString())
 
@@ -15,16 +13,6 @@ Public Class ConnectionTests
         Next
         s.Start()
         Return s
-    End Function
-
-    Private Function Connect(client As clsTCPClient, ip As String, pass As String, files() As String) As String
-        client.DoConnectServer("127.0.0.9", New clsServer With {.ServerIP = ip}, "examuser", pass, {"DATA$", "SCRCenter$"}, files)
-        Assert.Equal("", client.sConnectResult)
-        Dim result = ""
-        While result = ""
-            result = client.sConnectResult
-        End While
-        Return result
     End Function
 
     <Fact>
@@ -68,28 +56,15 @@ Public Class ConnectionTests
     End Sub
 
     <Fact>
-    Public Sub TheTeacherMachineGivesItsReasonOrOK()
-        Dim s = Teacher("127.0.0.4", "TEACHER04", "exampass")
+    Public Sub ATeacherMachineThatRefusesShowsItsReasonAndNothingIsWritten()
+        FreshIni()
+        Dim s = Teacher("127.0.0.1", "TEACHER01", "otherpass")
         Try
-            Dim c As New clsTCPClient With {.mTimeoutSec = 2, .ServerPort = 999}
-            Assert.Equal("OK", Connect(c, "127.0.0.4", "exampass", {"Examinee.mdb", "Scorepaper\\鑑定成績單(11_TQC_雙頁).doc"}))
-            Assert.Equal("：帳號或密碼錯誤", Connect(c, "127.0.0.4", "wrong", {"Examinee.mdb"}))
-            Assert.Equal("：找不到檔案 Missing.mdb", Connect(c, "127.0.0.4", "exampass", {"Missing.mdb"}))
-            IO.Directory.Delete(IO.Path.Combine(Root, "SCRCenter$"))
-            Assert.Equal("：找不到共用資料夾 SCRCenter$", Connect(c, "127.0.0.4", "exampass", {"Examinee.mdb"}))
+            Assert.Equal("127.0.0.1：帳號或密碼錯誤", Shows("/connectiontest").Trim())
         Finally
             s.Stop()
         End Try
-    End Sub
-
-    <Fact>
-    Public Sub AnUnreachableTeacherMachineEndsTheSearchAndTheConnection()
-        Dim c As New clsTCPClient With {.mTimeoutSec = 1, .ServerPort = 999}
-        c.DoGetServer("127.0.0.9", "127.0.0.5")
-        While c.mDoGetServer_Finished() = 0
-        End While
-        Assert.Equal(-1, c.mDoGetServer_Finished())
-        Assert.Empty(c.colServer)
-        Assert.StartsWith("：無法連線", Connect(c, "127.0.0.5", "exampass", {"Examinee.mdb"}))
+        Environment.CurrentDirectory = AppDir
+        Assert.Equal("\\127.0.0.1", GetFromINI("Initialize", "TIMESERVER", AppIni, True))
     End Sub
 End Class

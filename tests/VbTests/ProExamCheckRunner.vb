@@ -25,6 +25,22 @@ Module ProExamCheckRunner
         Return Process.Start(info)
     End Function
 
+    ''' <summary>
+    ''' What proExamCheck's windows show for these switches, read by WindowReader in a process of its own
+    ''' (the program ends its process); one line a message or list row.
+    ''' </summary>
+    Public Function Shows(ParamArray args() As String) As String
+        Dim info As New ProcessStartInfo("mono", "ProcessHost.exe VbTests.dll VbTests.WindowReader PrintWindows " & String.Join(" ", args.Select(Function(a) "'" & a & "'")))
+        info.WorkingDirectory = AppDir
+        info.UseShellExecute = False
+        info.RedirectStandardOutput = True
+        info.EnvironmentVariables("MONO_IOMAP") = "all"
+        Dim p = Process.Start(info)
+        Dim output = p.StandardOutput.ReadToEndAsync()
+        Ends(p, 20000)
+        Return output.Result
+    End Function
+
     ''' <summary>True when the program ended by itself within the time; False when it still waits on a window.</summary>
     Public Function Ends(p As Process, ms As Integer) As Boolean
         If p.WaitForExit(ms) Then Return True

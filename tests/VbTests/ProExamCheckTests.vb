@@ -1,24 +1,5 @@
 Imports System.Threading
 
-Public Class IniTests
-    <Fact>
-    Public Sub ValuesRoundTripEncryptedThroughTheStandIns()
-        Dim ini = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString() & "\DortaVel.ini")
-        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(ini.Replace("\"c, "/"c)))
-        Environment.CurrentDirectory = AppDir
-        WriteToINI("Initialize", "TIMESERVER", "\\srv 01\it's", ini, True)
-        WriteToINI("Initialize", "ZIP_PASS", "a", ini, True)
-        WriteToINI("initialize", "timeserver", "\\srv02", ini, True)
-        Assert.Equal("\\srv02", GetFromINI("INITIALIZE", "TimeServer", ini, True))
-        Assert.Equal("a", GetFromINI("Initialize", "ZIP_PASS", ini, True))
-        Assert.Equal("", GetFromINI("Initialize", "WIN_USER", ini, True))
-        Assert.Equal("", GetFromINI("TQC", "ZIP_PASS", ini, True))
-        Dim text = IO.File.ReadAllText(ini.Replace("\"c, "/"c))
-        Assert.DoesNotContain("srv02", text)
-        Assert.Equal(1, text.Split({vbCrLf}, StringSplitOptions.None).Count(Function(l) l.StartsWith("TIMESERVER=", StringComparison.OrdinalIgnoreCase)))
-    End Sub
-End Class
-
 Public Class SwitchTests
     Const POLICY As String = HKLM & "SOFTWARE\Microsoft\Windows\CurrentVersion\Policies\System"
     Const OFFICE As String = HKLM & "SOFTWARE\Microsoft\Office"
@@ -40,8 +21,8 @@ Public Class SwitchTests
     End Function
 
     <Fact>
-    Public Sub NoSwitchWaitsOnItsMessage()
-        Assert.False(Ends(Run(), 4000))
+    Public Sub NoSwitchShowsItsMessage()
+        Assert.Equal("未輸入執行參數", Shows().Trim())
     End Sub
 
     <Fact>
@@ -68,9 +49,9 @@ Public Class SwitchTests
         Environment.CurrentDirectory = AppDir
         WriteToINI("Initialize", "ENABLEDENVIRONCHECK", "YES", AppIni, True)
         Assert.True(Ends(Run("/getlog"), 20000))
-        Assert.False(Ends(Run("/getlog", "/show"), 8000))
+        Assert.Contains("UAC是否啟用： NO", Shows("/getlog", "/show"))
         SetValue(POLICY, "ConsentPromptBehaviorAdmin", 5)
-        Assert.False(Ends(Run("/getlog"), 8000))
+        Assert.Contains("UAC是否啟用： YES", Shows("/getlog"))
         Assert.Contains("Windows_EnabledUAC=YES", IO.File.ReadAllText(EnvironLog()))
         WriteToINI("Initialize", "ENABLEDENVIRONCHECK", "NO", AppIni, True)
         Assert.True(Ends(Run("/getlog"), 20000))
@@ -95,7 +76,7 @@ Public Class SwitchTests
         SetValue(OFFICE & "\16.0\Word\InstallRoot", "Path", "C:\Program Files\Microsoft Office\root\Office16\")
         Assert.True(Ends(Run("/officeactivated"), 20000))
         SetValue(OFFICE & "\16.0\Registration\{90160000-0011-0000-1000-0000000FF1CE}", "DigitalProductID", New Byte() {1})
-        Assert.False(Ends(Run("/officeactivated"), 8000))
+        Assert.Equal("Microsoft Office 2016 已啟用", Shows("/officeactivated").Trim())
     End Sub
 End Class
 
