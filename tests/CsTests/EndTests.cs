@@ -62,9 +62,10 @@ namespace CsTests
             PrepareIni("TQC/ShowScoreSummary=YES");
             var end = new frmEnd(false);
             string[] rows = null;
-            using (new Dialogs(DialogResult.OK, typeof(frmScoreSummary)) { OnForm = f =>
+            using (new Dialogs(DialogResult.OK, typeof(frmScoreSummary), typeof(frmScoreList)) { OnForm = f =>
             {
-                rows = Field<ListView>(f, "lvScore").Items.Cast<ListViewItem>().Select(i => i.SubItems[0].Text + "=" + i.SubItems[1].Text).ToArray();
+                if (f is frmScoreSummary)
+                    rows = Field<ListView>(f, "lvScore").Items.Cast<ListViewItem>().Select(i => i.SubItems[0].Text + "=" + i.SubItems[1].Text).ToArray();
                 Handler(f, "btnOK_Click");
             } })
                 Handler(end, "btnViewScore_Click");
