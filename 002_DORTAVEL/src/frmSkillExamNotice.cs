@@ -20,7 +20,7 @@ namespace DORTAVEL
         {
             InitializeComponent();
             SystemResource oSource = modSystem.myResource;
-            Text = string.Format(oSource.GetString("FORM_SkillExam", "FRM_TEXT"), modSystem.myConfig.sSkillString);
+            Text = string.Format(oSource.GetString("FORM_SkillExamNotice", "FRM_TEXT"), modSystem.myConfig.sSkillString);
             btnOK.Text = oSource.GetString("FORM_SkillExamNotice", "BTN_OK");
 
             int.TryParse(modSystem.myConfig.sSKillNoticeTime, out mLeftSec);
