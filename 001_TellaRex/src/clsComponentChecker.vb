@@ -379,10 +379,10 @@ Public Class clsComponentChecker
             Dim mKey As String = "HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Internet Explorer\"
             Dim mValue As String = "svcVersion"
             ' svcVersion is tried first, and Version is read only when svcVersion is empty.
-            _IEVersion = My.Computer.Registry.GetValue(mKey, mValue, "").ToString
+            _IEVersion = My.Computer.Registry.GetValue(mKey, mValue, "") & ""
             If _IEVersion = "" Then
                 mValue = "Version"
-                _IEVersion = My.Computer.Registry.GetValue(mKey, mValue, "").ToString
+                _IEVersion = My.Computer.Registry.GetValue(mKey, mValue, "") & ""
             End If
         Catch ex As Exception
             Throw New System.Exception("GetIEInformation錯誤:" & ex.Message)
