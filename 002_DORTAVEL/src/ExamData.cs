@@ -535,8 +535,8 @@ namespace DORTAVEL
                 // The result is discarded. The call only makes a non-numeric field 0 throw, which
                 // the catch turns into a returned score of 0.
                 Convert.ToSingle(ScoreList[0]);
-                tmpDefinedScore = Convert.ToSingle(ScoreList[1]);
-                tmpErpMinusScore = Convert.ToSingle(ScoreList[2]);
+                tmpDefinedScore = Convert.ToDouble(ScoreList[1]);
+                tmpErpMinusScore = Convert.ToDouble(ScoreList[2]);
 
                 int nOkItem = 0, nNgItem = 0, nNoItem = 0;
                 double tmpErpMinus = 0;
@@ -558,8 +558,7 @@ namespace DORTAVEL
                 }
 
                 // Example: with 2 points per correct answer and 1 point deducted per wrong one, 40
-                // correct and 5 wrong give 80 − 5 = 75. The result can be negative. Values pass
-                // through float first, so fractional settings may lose precision.
+                // correct and 5 wrong give 80 − 5 = 75. The result can be negative.
                 Double tmpOkScore = nOkItem * tmpDefinedScore;
                 tmpErpMinus = nNgItem * tmpErpMinusScore;
                 tmpScore = tmpOkScore - tmpErpMinus;

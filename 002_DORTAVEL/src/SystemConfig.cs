@@ -95,114 +95,118 @@ namespace DORTAVEL
 
             string sC = File.ReadAllText(AppDomain.CurrentDomain.BaseDirectory + "DortaVel.ini", System.Text.Encoding.ASCII);
             string tmpFilePath = Path.GetTempFileName();
-
-            // The ini file is stored encrypted; the decrypted text goes to a temporary file
-            // because every setting below is read by file path.
-            File.WriteAllText(tmpFilePath, Common.StringDecrypt(sC), System.Text.Encoding.ASCII);
-
-            // A TestVersion that is not a whole number makes Convert.ToInt32 throw, and the
-            // constructor fails.
-            mTestVersion = Convert.ToInt32(Common.GetExamSetting("ExamClient", "TestVersion", "1", tmpFilePath));
-            sUILanguage = Common.GetExamSetting("Initialize", "UILanguage", "zh-tw", tmpFilePath);
-            sDefaultLogo = Common.GetExamSetting("ExamClient", "DefaultLogo", "TQC", tmpFilePath);
-            // Must run after TestVersion, UILanguage and DefaultLogo are read, since the image
-            // choice depends on all three.
-            SetSystemJPG();
-
-            sLocalIP = Common.GetLocalIP();
-            // LocalPort is also the default port in MainURL below, so it has to be read before the
-            // server URL is built.
-            sLocalPort = Common.GetExamSetting("ExamClient", "LocalPort", "80", tmpFilePath);
-            sExamServiceName = Common.GetExamSetting("Initialize", "ExamServiceName", "DortaVelService", tmpFilePath);
-            sExamServicePath = Common.GetExamSetting("Initialize", "ExamServicePath", @"C:\CSF\DortaVelService\", tmpFilePath);
-            // Builds "<path>\<name>.exe.config"; with the defaults that gives
-            // C:\CSF\DortaVelService\DortaVelService.exe.config.
-            sServiceConfigFile = sExamServicePath;
-            if (!sServiceConfigFile.EndsWith("\\"))
+            try
             {
-                sServiceConfigFile += "\\";
+                // The ini file is stored encrypted; the decrypted text goes to a temporary file
+                // because every setting below is read by file path.
+                File.WriteAllText(tmpFilePath, Common.StringDecrypt(sC), System.Text.Encoding.ASCII);
+
+                // A TestVersion that is not a whole number makes Convert.ToInt32 throw, and the
+                // constructor fails.
+                mTestVersion = Convert.ToInt32(Common.GetExamSetting("ExamClient", "TestVersion", "1", tmpFilePath));
+                sUILanguage = Common.GetExamSetting("Initialize", "UILanguage", "zh-tw", tmpFilePath);
+                sDefaultLogo = Common.GetExamSetting("ExamClient", "DefaultLogo", "TQC", tmpFilePath);
+                // Must run after TestVersion, UILanguage and DefaultLogo are read, since the image
+                // choice depends on all three.
+                SetSystemJPG();
+
+                sLocalIP = Common.GetLocalIP();
+                // LocalPort is also the default port in MainURL below, so it has to be read before the
+                // server URL is built.
+                sLocalPort = Common.GetExamSetting("ExamClient", "LocalPort", "80", tmpFilePath);
+                sExamServiceName = Common.GetExamSetting("Initialize", "ExamServiceName", "DortaVelService", tmpFilePath);
+                sExamServicePath = Common.GetExamSetting("Initialize", "ExamServicePath", @"C:\CSF\DortaVelService\", tmpFilePath);
+                // Builds "<path>\<name>.exe.config"; with the defaults that gives
+                // C:\CSF\DortaVelService\DortaVelService.exe.config.
+                sServiceConfigFile = sExamServicePath;
+                if (!sServiceConfigFile.EndsWith("\\"))
+                {
+                    sServiceConfigFile += "\\";
+                }
+                sServiceConfigFile += sExamServiceName + ".exe.config";
+                // The service config is updated only when it already exists at ServiceConfigFile; this
+                // writes the client's folder and port into it.
+                if (File.Exists(sServiceConfigFile))
+                {
+                    SaveExamServiceSettings(sServiceConfigFile);
+                }
+
+                // The folder name carries today's date, e.g. ...\Temp\DortaVelUpdate20240105\, so a run
+                // on another day uses a new folder.
+                sLocalUpdatePath = Path.GetTempPath() + "DortaVelUpdate" + DateTime.Now.ToString("yyyyMMdd") + "\\";
+
+                // Only the exact, case-sensitive text "YES" turns a flag on; any other value,
+                // including "yes", leaves it off.
+                if (Common.GetExamSetting("ExamClient", "CheckEnvironment", "NO", tmpFilePath) == "YES")
+                { bCheckEnvironment = true; }
+                else { bCheckEnvironment = false; }
+
+                if (Common.GetExamSetting("ExamClient", "RunProtect", "NO", tmpFilePath) == "YES")
+                { bBeforeRunProtect = true; }
+                else { bBeforeRunProtect = false; }
+
+                if (Common.GetExamSetting("ExamClient", "RunSecurityProxy", "NO", tmpFilePath) == "YES")
+                { bRunSecurityProxy = true; }
+                else { bRunSecurityProxy = false; }
+
+                mUploadMethod = Convert.ToInt32(Common.GetExamSetting("ExamClient", "UploadMethod", "0", tmpFilePath));
+
+                sServerURL = Common.GetExamSetting("WebAPI", "MainURL", "http://" + sLocalIP + ":" + sLocalPort + "/", tmpFilePath);
+                sClientLogin = sServerURL + Common.GetExamSetting("WebAPI", "ClientLogin", "api/Login/ClientLogin/", tmpFilePath);
+                sReportClientStatus = sServerURL + Common.GetExamSetting("WebAPI", "ReportClientStatus", "api/Login/ReportClientStatus/", tmpFilePath);
+
+                sLoginAvailable = sServerURL + Common.GetExamSetting("WebAPI", "LoginAvailable", "api/Login/LoginAvailable", tmpFilePath);
+                sGetExamWorkerPWD = sServerURL + Common.GetExamSetting("WebAPI", "GetExamWorkerPWD", "api/Login/GetExamWorkerPWD", tmpFilePath);
+
+                sGetExamZipFile = sServerURL + Common.GetExamSetting("WebAPI", "GetExamZipFile", "api/FileAccess/GetExamZipFile", tmpFilePath);
+                sGetImageZipFile = sServerURL + Common.GetExamSetting("WebAPI", "GetImageZipFile", "api/FileAccess/GetImageZipFile", tmpFilePath);
+                sGetImageByFileName = sServerURL + Common.GetExamSetting("WebAPI", "GetImageByFileName", "api/FileAccess/GetImageByFileName", tmpFilePath);
+                sGetANSZipFile = sServerURL + Common.GetExamSetting("WebAPI", "GetANSZipFile", "api/FileAccess/GetANSZipFile", tmpFilePath);
+                // The setting key is GetExamPDFFile even though the property is sGetExamPaper.
+                sGetExamPaper = sServerURL + Common.GetExamSetting("WebAPI", "GetExamPDFFile", "api/FileAccess/GetExamPDFFile", tmpFilePath);
+                sGetEmptyANSDB = sServerURL + Common.GetExamSetting("WebAPI", "GetEmptyANSDB", "api/FileAccess/GetEmptyANSDB", tmpFilePath);
+
+                sUploadANSFile = sServerURL + Common.GetExamSetting("WebAPI", "UploadANSFile", "api/FileAccess/UploadANSFile", tmpFilePath);
+                sUploadDATFile = sServerURL + Common.GetExamSetting("WebAPI", "UploadDATFile", "api/FileAccess/UploadDATFile", tmpFilePath);
+                sUploadOAANS = sServerURL + Common.GetExamSetting("WebAPI", "UploadOAANS", "api/FileAccess/UploadOAANS", tmpFilePath);
+                sUploadScoreReport = sServerURL + Common.GetExamSetting("WebAPI", "UploadScoreReport", "api/FileAccess/UploadScoreReport", tmpFilePath);
+                sIsLastSCRExisted = sServerURL + Common.GetExamSetting("WebAPI", "IsLastSCRExisted", "api/FileAccess/IsLastSCRExisted", tmpFilePath);
+                sGetSCRZipFile = sServerURL + Common.GetExamSetting("WebAPI", "GetSCRZipFile", "api/FileAccess/GetSCRZipFile", tmpFilePath);
+                sHaveNewSetting = sServerURL + Common.GetExamSetting("WebAPI", "HaveNewSetting", "api/FileAccess/HaveNewSetting", tmpFilePath);
+                sGetExamSkillTBList = sServerURL + Common.GetExamSetting("WebAPI", "GetExamSkillTBList", "api/FileAccess/GetExamSkillTBList", tmpFilePath);
+                sGetSCRDATFile = sServerURL + Common.GetExamSetting("WebAPI", "GetSCRDATFile", "api/FileAccess/GetSCRDATFile", tmpFilePath);
+                sUploadCheckLog = sServerURL + Common.GetExamSetting("WebAPI", "UploadCheckLog", "api/FileAccess/UploadCheckLog", tmpFilePath);
+
+                sGetCSFAP = sServerURL + Common.GetExamSetting("WebAPI", "GetCSFAP", "api/ExamData/GetCSFAP", tmpFilePath);
+                sGetCSFSEL = sServerURL + Common.GetExamSetting("WebAPI", "GetCSFSEL", "api/ExamData/GetCSFSEL", tmpFilePath);
+                sGetSCRAPANS = sServerURL + Common.GetExamSetting("WebAPI", "GetSCRAPANS", "api/ExamData/GetSCRAPANS", tmpFilePath);
+                sGetSCRSELANS = sServerURL + Common.GetExamSetting("WebAPI", "GetSCRSELANS", "api/ExamData/GetSCRSELANS", tmpFilePath);
+                // The key is UploadAPANS but the default route is UploadSCRAPANS; the same holds for
+                // the two lines after it.
+                sUploadAPANS = sServerURL + Common.GetExamSetting("WebAPI", "UploadAPANS", "api/ExamData/UploadSCRAPANS", tmpFilePath);
+                sUploadSELANS = sServerURL + Common.GetExamSetting("WebAPI", "UploadSELANS", "api/ExamData/UploadSCRSELANS", tmpFilePath);
+                sUploadSCORE = sServerURL + Common.GetExamSetting("WebAPI", "UploadSCORE", "api/ExamData/UploadSCRSCORE", tmpFilePath);
+
+                sHaveUpdateFile = sServerURL + Common.GetExamSetting("WebAPI", "HaveUpdateFile", "api/LocalUpdate/HaveUpdateFile", tmpFilePath);
+                sGetUpdateZipFile = sServerURL + Common.GetExamSetting("WebAPI", "GetUpdateZipFile", "api/LocalUpdate/GetUpdateZipFile", tmpFilePath);
+                sFilesUpdated = sServerURL + Common.GetExamSetting("WebAPI", "FilesUpdated", "api/LocalUpdate/FilesUpdated", tmpFilePath);
+
+                sVersionNo = GetVersion();
+                // The notice time is fixed here and is not read from the ini file.
+                sSKillNoticeTime = "25";
+
+                SkillScoreConfig = GetSkillScoreConfig(tmpFilePath);
+                SkillScoreOnlineConfig = GetSkillScoreOnlineConfig(tmpFilePath);
+                SkillExamOnlineConfig = GetSkillExamOnlineConfig(tmpFilePath);
             }
-            sServiceConfigFile += sExamServiceName + ".exe.config";
-            // The service config is updated only when it already exists at ServiceConfigFile; this
-            // writes the client's folder and port into it.
-            if (File.Exists(sServiceConfigFile))
+            finally
             {
-                SaveExamServiceSettings(sServiceConfigFile);
-            }
-
-            // The folder name carries today's date, e.g. ...\Temp\DortaVelUpdate20240105\, so a run
-            // on another day uses a new folder.
-            sLocalUpdatePath = Path.GetTempPath() + "DortaVelUpdate" + DateTime.Now.ToString("yyyyMMdd") + "\\";
-
-            // Only the exact, case-sensitive text "YES" turns a flag on; any other value,
-            // including "yes", leaves it off.
-            if (Common.GetExamSetting("ExamClient", "CheckEnvironment", "NO", tmpFilePath) == "YES")
-            { bCheckEnvironment = true; }
-            else { bCheckEnvironment = false; }
-
-            if (Common.GetExamSetting("ExamClient", "RunProtect", "NO", tmpFilePath) == "YES")
-            { bBeforeRunProtect = true; }
-            else { bBeforeRunProtect = false; }
-
-            if (Common.GetExamSetting("ExamClient", "RunSecurityProxy", "NO", tmpFilePath) == "YES")
-            { bRunSecurityProxy = true; }
-            else { bRunSecurityProxy = false; }
-
-            mUploadMethod = Convert.ToInt32(Common.GetExamSetting("ExamClient", "UploadMethod", "0", tmpFilePath));
-
-            sServerURL = Common.GetExamSetting("WebAPI", "MainURL", "http://" + sLocalIP + ":" + sLocalPort + "/", tmpFilePath);
-            sClientLogin = sServerURL + Common.GetExamSetting("WebAPI", "ClientLogin", "api/Login/ClientLogin/", tmpFilePath);
-            sReportClientStatus = sServerURL + Common.GetExamSetting("WebAPI", "ReportClientStatus", "api/Login/ReportClientStatus/", tmpFilePath);
-
-            sLoginAvailable = sServerURL + Common.GetExamSetting("WebAPI", "LoginAvailable", "api/Login/LoginAvailable", tmpFilePath);
-            sGetExamWorkerPWD = sServerURL + Common.GetExamSetting("WebAPI", "GetExamWorkerPWD", "api/Login/GetExamWorkerPWD", tmpFilePath);
-
-            sGetExamZipFile = sServerURL + Common.GetExamSetting("WebAPI", "GetExamZipFile", "api/FileAccess/GetExamZipFile", tmpFilePath);
-            sGetImageZipFile = sServerURL + Common.GetExamSetting("WebAPI", "GetImageZipFile", "api/FileAccess/GetImageZipFile", tmpFilePath);
-            sGetImageByFileName = sServerURL + Common.GetExamSetting("WebAPI", "GetImageByFileName", "api/FileAccess/GetImageByFileName", tmpFilePath);
-            sGetANSZipFile = sServerURL + Common.GetExamSetting("WebAPI", "GetANSZipFile", "api/FileAccess/GetANSZipFile", tmpFilePath);
-            // The setting key is GetExamPDFFile even though the property is sGetExamPaper.
-            sGetExamPaper = sServerURL + Common.GetExamSetting("WebAPI", "GetExamPDFFile", "api/FileAccess/GetExamPDFFile", tmpFilePath);
-            sGetEmptyANSDB = sServerURL + Common.GetExamSetting("WebAPI", "GetEmptyANSDB", "api/FileAccess/GetEmptyANSDB", tmpFilePath);
-
-            sUploadANSFile = sServerURL + Common.GetExamSetting("WebAPI", "UploadANSFile", "api/FileAccess/UploadANSFile", tmpFilePath);
-            sUploadDATFile = sServerURL + Common.GetExamSetting("WebAPI", "UploadDATFile", "api/FileAccess/UploadDATFile", tmpFilePath);
-            sUploadOAANS = sServerURL + Common.GetExamSetting("WebAPI", "UploadOAANS", "api/FileAccess/UploadOAANS", tmpFilePath);
-            sUploadScoreReport = sServerURL + Common.GetExamSetting("WebAPI", "UploadScoreReport", "api/FileAccess/UploadScoreReport", tmpFilePath);
-            sIsLastSCRExisted = sServerURL + Common.GetExamSetting("WebAPI", "IsLastSCRExisted", "api/FileAccess/IsLastSCRExisted", tmpFilePath);
-            sGetSCRZipFile = sServerURL + Common.GetExamSetting("WebAPI", "GetSCRZipFile", "api/FileAccess/GetSCRZipFile", tmpFilePath);
-            sHaveNewSetting = sServerURL + Common.GetExamSetting("WebAPI", "HaveNewSetting", "api/FileAccess/HaveNewSetting", tmpFilePath);
-            sGetExamSkillTBList = sServerURL + Common.GetExamSetting("WebAPI", "GetExamSkillTBList", "api/FileAccess/GetExamSkillTBList", tmpFilePath);
-            sGetSCRDATFile = sServerURL + Common.GetExamSetting("WebAPI", "GetSCRDATFile", "api/FileAccess/GetSCRDATFile", tmpFilePath);
-            sUploadCheckLog = sServerURL + Common.GetExamSetting("WebAPI", "UploadCheckLog", "api/FileAccess/UploadCheckLog", tmpFilePath);
-
-            sGetCSFAP = sServerURL + Common.GetExamSetting("WebAPI", "GetCSFAP", "api/ExamData/GetCSFAP", tmpFilePath);
-            sGetCSFSEL = sServerURL + Common.GetExamSetting("WebAPI", "GetCSFSEL", "api/ExamData/GetCSFSEL", tmpFilePath);
-            sGetSCRAPANS = sServerURL + Common.GetExamSetting("WebAPI", "GetSCRAPANS", "api/ExamData/GetSCRAPANS", tmpFilePath);
-            sGetSCRSELANS = sServerURL + Common.GetExamSetting("WebAPI", "GetSCRSELANS", "api/ExamData/GetSCRSELANS", tmpFilePath);
-            // The key is UploadAPANS but the default route is UploadSCRAPANS; the same holds for
-            // the two lines after it.
-            sUploadAPANS = sServerURL + Common.GetExamSetting("WebAPI", "UploadAPANS", "api/ExamData/UploadSCRAPANS", tmpFilePath);
-            sUploadSELANS = sServerURL + Common.GetExamSetting("WebAPI", "UploadSELANS", "api/ExamData/UploadSCRSELANS", tmpFilePath);
-            sUploadSCORE = sServerURL + Common.GetExamSetting("WebAPI", "UploadSCORE", "api/ExamData/UploadSCRSCORE", tmpFilePath);
-
-            sHaveUpdateFile = sServerURL + Common.GetExamSetting("WebAPI", "HaveUpdateFile", "api/LocalUpdate/HaveUpdateFile", tmpFilePath);
-            sGetUpdateZipFile = sServerURL + Common.GetExamSetting("WebAPI", "GetUpdateZipFile", "api/LocalUpdate/GetUpdateZipFile", tmpFilePath);
-            sFilesUpdated = sServerURL + Common.GetExamSetting("WebAPI", "FilesUpdated", "api/LocalUpdate/FilesUpdated", tmpFilePath);
-
-            sVersionNo = GetVersion();
-            // The notice time is fixed here and is not read from the ini file.
-            sSKillNoticeTime = "25";
-
-            SkillScoreConfig = GetSkillScoreConfig(tmpFilePath);
-            SkillScoreOnlineConfig = GetSkillScoreOnlineConfig(tmpFilePath);
-            SkillExamOnlineConfig = GetSkillExamOnlineConfig(tmpFilePath);
-
-            // The decrypted copy is removed once all settings are read; an exception thrown
-            // earlier in the constructor leaves it in the temp folder.
-            if (File.Exists(tmpFilePath))
-            {
-                File.Delete(tmpFilePath);
+                // The decrypted copy is removed once all settings are read, and also when reading
+                // them throws.
+                if (File.Exists(tmpFilePath))
+                {
+                    File.Delete(tmpFilePath);
+                }
             }
         }
         /// <summary>
@@ -351,7 +355,8 @@ namespace DORTAVEL
                     FindUserRules = false; break;
                 }
 
-                if (FindUserRules && item.ToLower().Contains(NewIP.ToLower()))
+                // The whole rule is matched, quotes included, so 10.0.0.1 is not taken for 10.0.0.12.
+                if (FindUserRules && item.ToLower().Contains("\"@@" + NewIP.ToLower() + "\""))
                 {
                     IsAdded = true; break;
                 }

@@ -407,9 +407,9 @@ namespace DORTAVEL
 			}
 			if (str.EndsWith("/"))
 			{
-				// Replace removes every "/" in the string, not just the trailing one. A path such
-				// as "host/app/" is shown as "hostapp".
-				str = str.Replace("/", "");
+				// Only the trailing "/" is dropped, so a path such as "host/app/" is shown as
+				// "host/app".
+				str = str.Substring(0, str.Length - 1);
 			}
 			return str;
 		}

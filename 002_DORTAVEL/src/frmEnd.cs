@@ -336,11 +336,11 @@ namespace DORTAVEL
 
                     ScorePaperFiles = lstFile;
 
-                    // The report button is enabled only when at least one file was produced. A
-                    // null or empty list leaves it disabled.
+                    // The report button is shown only when at least one file was produced. A
+                    // null or empty list leaves it hidden.
                     if (lstFile != null && lstFile.Count > 0)
                     {
-                        btnViewScoreReport.Enabled = true;
+                        btnViewScoreReport.Visible = true;
                     }
 
                     if (bAutoPrintScorePaper)

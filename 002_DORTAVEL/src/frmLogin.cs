@@ -455,7 +455,15 @@ namespace DORTAVEL
                 // non-empty.
                 if (sExamWorkerPWD == "")
                 {
-                    sExamWorkerPWD = modSystem.examFlow.GetExamWorkerPWD(modSystem.myConfig.sGetExamWorkerPWD);
+                    // A server lost since the check above is logged; the next tick asks again.
+                    try
+                    {
+                        sExamWorkerPWD = modSystem.examFlow.GetExamWorkerPWD(modSystem.myConfig.sGetExamWorkerPWD);
+                    }
+                    catch (Exception ex)
+                    {
+                        modSystem.myLog.WriteLog("error in GetExamWorkerPWD() : " + ex.Message);
+                    }
                 }
 
                 // Update checks and settings reload run once per form lifetime, even if they fail.

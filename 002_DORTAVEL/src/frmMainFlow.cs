@@ -315,57 +315,63 @@ namespace DORTAVEL
 
                 foreach (DORTAVEL.Model.CSFAPTest p in modSystem.examData.ListCSFAPTest)
                 {
-                    if (p.ExamineeAnswer.Trim() == "") continue;
-
-                    //判斷考生答案是否等于正確答案
-                    double dbStanAnswer=0;
-                    double dbExamanswer=0;
-                    //判断标准答案是否是数字型
-                    if (p.TYPE.Trim() == "0" && double.TryParse(p.StandardAnswer, out dbStanAnswer) && double.TryParse(p.ExamineeAnswer, out dbExamanswer))
+                    // One item that throws is logged and left unscored; the items after it are still scored.
+                    try
                     {
-                        //两者相等，则直接判该题为做对了，给从该题满分
-                        if (Convert.ToDecimal(dbExamanswer) == Convert.ToDecimal(dbStanAnswer))
+                        if (p.ExamineeAnswer.Trim() == "") continue;
+
+                        //判斷考生答案是否等于正確答案
+                        double dbStanAnswer=0;
+                        double dbExamanswer=0;
+                        //判断标准答案是否是数字型
+                        if (p.TYPE.Trim() == "0" && double.TryParse(p.StandardAnswer, out dbStanAnswer) && double.TryParse(p.ExamineeAnswer, out dbExamanswer))
                         {
-                           // Comparing as decimal rounds each double to 15 significant digits, so
-                           // 0.1+0.2 and 0.3 count as equal. A parsed value such as NaN or 1e30
-                           // makes Convert.ToDecimal throw, which ends scoring for all remaining
-                           // items.
-                           p.FinalScore = p.DefinedScore;
-                           continue;
+                            //两者相等，则直接判该题为做对了，给从该题满分
+                            if (Convert.ToDecimal(dbExamanswer) == Convert.ToDecimal(dbStanAnswer))
+                            {
+                               // Comparing as decimal rounds each double to 15 significant digits, so
+                               // 0.1+0.2 and 0.3 count as equal. A parsed value such as NaN or 1e30
+                               // makes Convert.ToDecimal throw, which leaves this item unscored.
+                               p.FinalScore = p.DefinedScore;
+                               continue;
+                            }
+                            else
+                            {
+                                //容许误差大于0,且差额在误差范围以内
+                                if (  (p.EPSILON>0)
+                                   && (Convert.ToDecimal(dbExamanswer) >= Convert.ToDecimal(dbStanAnswer) - Convert.ToDecimal(p.EPSILON))  //没有 >=  会有问题
+                                   && (Convert.ToDecimal(dbExamanswer) <= Convert.ToDecimal(dbStanAnswer) + Convert.ToDecimal(p.EPSILON)) )
+                                {
+                                    // Both bounds are inclusive. With a standard answer of 3.14 and an
+                                    // EPSILON of 0.01, both 3.13 and 3.15 get full score.
+                                    p.FinalScore = p.DefinedScore;
+                                    continue;
+                                }
+                            }
                         }
                         else
                         {
-                            //容许误差大于0,且差额在误差范围以内
-                            if (  (p.EPSILON>0)
-                               && (Convert.ToDecimal(dbExamanswer) >= Convert.ToDecimal(dbStanAnswer) - Convert.ToDecimal(p.EPSILON))  //没有 >=  会有问题
-                               && (Convert.ToDecimal(dbExamanswer) <= Convert.ToDecimal(dbStanAnswer) + Convert.ToDecimal(p.EPSILON)) )
+                            //普通判断正确为给满分
+                            if (p.ExamineeAnswer.ToUpper().Trim() == p.StandardAnswer.ToUpper().Trim())
                             {
-                                // Both bounds are inclusive. With a standard answer of 3.14 and an
-                                // EPSILON of 0.01, both 3.13 and 3.15 get full score.
+                                // Text answers are compared after trimming and ignoring case.
                                 p.FinalScore = p.DefinedScore;
                                 continue;
                             }
                         }
-                    }
-                    else
-                    {
-                        //普通判断正确为给满分
-                        if (p.ExamineeAnswer.ToUpper().Trim() == p.StandardAnswer.ToUpper().Trim())
+
+                        //处理倒扣分数
+                        if (p.ERRDSCR)
                         {
-                            // Text answers are compared after trimming and ignoring case.
-                            p.FinalScore = p.DefinedScore;
-                            continue;
+                            // A wrong answer costs a quarter of the item's score. For example, a
+                            // DefinedScore of 8 gives -2.
+                            p.FinalScore = (-1) * p.DefinedScore / 4; 
                         }
                     }
-
-                    //处理倒扣分数
-                    if (p.ERRDSCR)
+                    catch (Exception ex)
                     {
-                        // A wrong answer costs a quarter of the item's score. For example, a
-                        // DefinedScore of 8 gives -2.
-                        p.FinalScore = (-1) * p.DefinedScore / 4; 
+                        modSystem.myLog.WriteLog("DoFillBlankScoring(" + p.ApNo + "):" + ex.Message);
                     }
-
                 }
             }
             catch (Exception ex)

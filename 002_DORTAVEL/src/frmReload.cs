@@ -241,6 +241,7 @@ namespace DORTAVEL
         {
             // Holds the numerals of the reloaded questions; the finish message shows them.
             var sError = "";
+            var result = DialogResult.OK;
             // All inputs are disabled while DoReload runs, so the check box selection and the
             // buttons cannot change during the download.
             groupBox1.Enabled = false;
@@ -264,6 +265,8 @@ namespace DORTAVEL
             {
                 this.Cursor = Cursors.Default;
                 modSystem.myLog.WriteLog("frmReload:Fail to DoReload() " + ex.Message);
+                MessageBox.Show(string.Format(modSystem.myResource.GetString("FORM_Reload", "MSG_FailDownload"), ex.Message), modSystem.myResource.GetString("APPLICATION", "AppName"), MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                result = DialogResult.Cancel;
             }
             finally
             {
@@ -274,8 +277,8 @@ namespace DORTAVEL
                 btnOK.BackgroundImage = DORTAVEL.Properties.Resources.btnBGBlue;
                 btnCancel.BackgroundImage = DORTAVEL.Properties.Resources.btnBGBlue;
             }
-            // Reached after success and after failure alike.
-            this.DialogResult = DialogResult.OK;
+            // Reached after success and after failure alike; a failure returns Cancel.
+            this.DialogResult = result;
             bCloseSystem = true;
             this.Close();
         } //private void btnOK_Click(object sender, EventArgs e)

@@ -490,7 +490,8 @@ namespace DORTAVEL
                 modSystem.myLog.WriteLog("frmScoreList()-Load Score of SkillExam");
 
                 labSkillScore.Text = string.Format(modSystem.myResource.GetString("FORM_ScoreList", "LAB_SkillScore"), modSystem.myConfig.sSkillString, "");
-                if (modSystem.examinee.SkillAutoScore)
+                // As AdjustLocation_Single lays it out, the skill score panel needs ShowScore too.
+                if (modSystem.examinee.SkillAutoScore && ShowScore)
                 {
                     labFillBlankScore.Text = string.Format(modSystem.myResource.GetString("FORM_ScoreList", "LAB_SkillScore"), modSystem.myConfig.sSkillString, "");
                     labFillBlankQCount.Text = string.Format(modSystem.myResource.GetString("FORM_ScoreList", "LAB_FillBlankQCount"), (modSystem.examData.Skillscores.GetUpperBound(0) + 1).ToString());

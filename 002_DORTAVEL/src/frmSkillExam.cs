@@ -210,9 +210,13 @@ namespace DORTAVEL
                     if (mLeftSec <= 0)
                     {
                         modSystem.myLog.WriteLog("frmSkillExam: TimerShowTask() Time's up.");
-                        tslExamInfo.Text = objExaminee.SUBNAME;
-                        tslUserInfo.Text = objExaminee.ID +" / "+ objExaminee.NAME;
-                        tslExamTime.Text = string.Format("00:00 / {0}:00", mTotalMin);
+                        // The labels are set on the UI thread, where their TextChanged handler runs.
+                        this.BeginInvoke((MethodInvoker)delegate
+                        {
+                            tslExamInfo.Text = objExaminee.SUBNAME;
+                            tslUserInfo.Text = objExaminee.ID +" / "+ objExaminee.NAME;
+                            tslExamTime.Text = string.Format("00:00 / {0}:00", mTotalMin);
+                        });
                         this.BeginInvoke(new UpdateControl(UpadteFormText), new object[] { this });
                         // FinishExam is queued after the title update, so the title shows 00:00
                         // before the toolbar is disabled and the end is reported.
@@ -220,9 +224,13 @@ namespace DORTAVEL
                     }
                     else
                     {
-                        tslExamInfo.Text = objExaminee.SUBNAME;
-                        tslUserInfo.Text = objExaminee.ID + " / " + objExaminee.NAME;
-                        tslExamTime.Text = string.Format("{0}:{1} / {2}:00", (mLeftSec/60).ToString("00"), (mLeftSec % 60).ToString("00") , mTotalMin);
+                        string sExamTime = string.Format("{0}:{1} / {2}:00", (mLeftSec/60).ToString("00"), (mLeftSec % 60).ToString("00") , mTotalMin);
+                        this.BeginInvoke((MethodInvoker)delegate
+                        {
+                            tslExamInfo.Text = objExaminee.SUBNAME;
+                            tslUserInfo.Text = objExaminee.ID + " / " + objExaminee.NAME;
+                            tslExamTime.Text = sExamTime;
+                        });
                         this.BeginInvoke(new UpdateControl(UpadteFormText), new object[] { this });
                     }
                 }
@@ -241,6 +249,8 @@ namespace DORTAVEL
             if (e.CloseReason == CloseReason.TaskManagerClosing || e.CloseReason == CloseReason.WindowsShutDown)
             {
                 modSystem.myLog.WriteLog("frmSkillExam: Form_Close with TaskManagerClosing or WindowsShutDown");
+                // The end is taken now, since FinishExam may not have run.
+                dEnd = DateTime.Now;
                 if (this.sTempReloadFolder != "" && System.IO.Directory.Exists(this.sTempReloadFolder))
                 {
                     modSystem.DeleteFolder(this.sTempReloadFolder);

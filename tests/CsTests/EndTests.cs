@@ -38,6 +38,20 @@ namespace CsTests
         }
 
         [Fact]
+        public void TheEndScreenOffersTheScoreReports() => Run(EndScreen);
+
+        static void EndScreen()
+        {
+            Sitting("2", "3", "4", "1", "");
+            var end = new frmEnd(false);
+            end.Show();
+            Assert.True(PumpUntil(() => Field<Label>(end, "labWarning").Text == ""));
+            Assert.True(Field<Button>(end, "btnViewScoreReport").Visible);
+            Field<System.Threading.Timer>(end, "TimerWork")?.Dispose();
+            end.Hide();
+        }
+
+        [Fact]
         public void TheScoreListShowsEachAnswerAsALetter() => Run(ScoreList);
 
         static void ScoreList()
@@ -51,6 +65,14 @@ namespace CsTests
                 .Select(r => string.Join(",", r.Cells.Cast<DataGridViewCell>().Select(c => Convert.ToString(c.Value)))).ToArray();
             Assert.Equal(new[] { "001,B,B,20,0", "002,A,C,0,5", "003,,D,0,0", "004,A,A,20,0", "005,D,B,0,5" }, rows);
             list.Hide();
+
+            // The single version with scores hidden keeps the skill score panel hidden too.
+            PrepareIni("TQC/ShowScore=NO");
+            modSystem.myConfig.mTestVersion = 2;
+            var single = new frmScoreList(false);
+            single.Show();
+            Assert.False(Field<Panel>(single, "panelFillBlank").Visible);
+            single.Hide();
         }
 
         [Fact]
@@ -80,8 +102,8 @@ namespace CsTests
         {
             Sitting("2", "1", "", "1", "4");
             string resource = AppDomain.CurrentDomain.BaseDirectory + "Resource/zh-tw/";
-            var report = (ScoreReport)typeof(ScorePaperProcess).GetMethod("GetScoreReport", BindingFlags.NonPublic | BindingFlags.Static)
-                .Invoke(null, new object[] { modSystem.examinee, resource, false });
+            MethodInfo getReport = typeof(ScorePaperProcess).GetMethod("GetScoreReport", BindingFlags.NonPublic | BindingFlags.Static);
+            var report = (ScoreReport)getReport.Invoke(null, new object[] { modSystem.examinee, resource, false });
             Assert.Equal("王小明", report.ExamineeName);
             Assert.Equal(new[] { "2", "2", "1" }, new[] { report.CourseGotNum, report.CourseLostNum, report.CourseNoneNum });
             Assert.Equal("20", report.Skill1Got);
@@ -100,6 +122,10 @@ namespace CsTests
             Environment.SetEnvironmentVariable("PATH", AppDomain.CurrentDomain.BaseDirectory + "opener:" + Environment.GetEnvironmentVariable("PATH"));
             ScorePaperProcess.Print(resource, modSystem.examinee, false, false);
             Assert.Equal(new[] { "21_Check_autoscore", "21_Score_autoscore" }, Directory.GetFiles(spool).Select(f => Path.GetFileNameWithoutExtension(f).Split(new[] { '_' }, 3)[2]).OrderBy(n => n));
+
+            // Points that a float cannot hold exactly: 2 right at 0.7, 2 wrong at 0.1.
+            modSystem.examinee.COURSEDIS = "100,0.7,0.1";
+            Assert.Equal("1.2", ((ScoreReport)getReport.Invoke(null, new object[] { modSystem.examinee, resource, false })).CourseSumScore);
         }
 
         [Fact]

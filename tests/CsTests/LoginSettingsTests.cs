@@ -63,6 +63,14 @@ namespace CsTests
             Field<TextBox>(single, "txtLoginID").Text = "A123456789";
             Handler(single, "btnOK_Click");
             Assert.Equal(DialogResult.OK, single.DialogResult);
+
+            // A server that fails the supervisor password request still lets the login start.
+            PrepareIni("WebAPI/GetExamWorkerPWD=api/Login/Missing");
+            frmSplash.Initialize();
+            var lost = new frmLogin();
+            lost.Show();
+            Assert.True(PumpUntil(() => Field<Button>(lost, "btnOK").Enabled));
+            lost.Dispose();
         }
 
         [Fact]
@@ -183,8 +191,10 @@ namespace CsTests
             Directory.CreateDirectory("/opt/CSF/DortaVelService");
             foreach (string f in new[] { "DortaVelService.exe", "DortaVelService.exe.config" })
                 File.Copy(app + f, "/opt/CSF/DortaVelService/" + f, true);
-            File.Delete(app + "PAC.dat");
-            PrepareIni();
+            // A rule already listed for 127.0.0.10, whose text begins with the server's 127.0.0.1.
+            File.WriteAllText(app + "PAC.dat", Common.StringEncrypt("var userrules = [\n    \"@@127.0.0.10\",\n];\n"));
+            // A server address with a path.
+            PrepareIni("WebAPI/MainURL=" + ServerFixture.Url + "exam/");
             frmSplash.Initialize();
             string image = Path.Combine(Path.GetTempPath(), "school.png");
             File.Copy(app + "BMP/CSF.jpg", image, true);
@@ -198,7 +208,7 @@ namespace CsTests
             string ini = Path.GetTempFileName();
             File.WriteAllText(ini, Common.StringDecrypt(File.ReadAllText(app + "DortaVel.ini")));
             Assert.Equal("18083", Common.GetExamSetting("ExamClient", "LocalPort", "", ini));
-            Assert.Equal(ServerFixture.Url, Common.GetExamSetting("WebAPI", "MainURL", "", ini));
+            Assert.Equal(ServerFixture.Url + "exam/", Common.GetExamSetting("WebAPI", "MainURL", "", ini));
             Assert.True(File.Exists(app + "BMP/UserDefined/school.png"));
             Assert.Equal(app + "BMP\\UserDefined\\school.png", modSystem.myConfig.sBackgroundImageFile);
             Assert.Contains("\"@@127.0.0.1\",", Common.StringDecrypt(File.ReadAllText(app + "PAC.dat")));

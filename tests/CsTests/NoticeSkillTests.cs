@@ -80,13 +80,29 @@ namespace CsTests
             modSystem.mySubject = new Subject("TQC") { MODEL = "21", ExamPaperNo = "TQC+WD6", SubjectNo = "WD" };
             modSystem.examinee.SPENDTIME = (modSystem.examinee.SKILLTIME + modSystem.examinee.COURSETIME) * 60 - 3;
             var exam = new frmSkillExam();
+            // The clock, and the two-minute reminder its change raises, stay on the UI thread.
+            var threads = new System.Collections.Generic.HashSet<int>();
+            Field<ToolStripLabel>(exam, "tslExamTime").TextChanged += (s, e) => threads.Add(System.Threading.Thread.CurrentThread.ManagedThreadId);
             using (var dialogs = new Dialogs(DialogResult.OK, typeof(frmSkillExamNotice)))
             {
                 exam.Show();
                 Assert.True(PumpUntil(() => exam.IsDisposed || !exam.Visible, 40));
             }
             Assert.Equal(DialogResult.OK, exam.DialogResult);
-            Assert.Matches("A123456789\t1151215\t127.0.0.1\t3\t\\d+", File.ReadAllText(Path.Combine(Store, "status.log")));
+            Assert.Equal(new[] { System.Threading.Thread.CurrentThread.ManagedThreadId }, threads);
+            string status = Path.Combine(Store, "status.log");
+            Assert.Matches("A123456789\t1151215\t127.0.0.1\t3\t\\d+", File.ReadAllText(status));
+
+            // A shutdown while time remains still reports the end of the skill exam.
+            modSystem.examinee.SPENDTIME = 0;
+            int reported = File.ReadAllLines(status).Length;
+            var shutDown = new frmSkillExam();
+            shutDown.Show();
+            Assert.True(PumpUntil(() => Field<System.Threading.Timer>(shutDown, "TimerShow") != null));
+            shutDown.GetType().GetMethod("frmSkillExam_FormClosing", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(shutDown, new object[] { null, new FormClosingEventArgs(CloseReason.WindowsShutDown, false) });
+            Assert.Equal(reported + 1, File.ReadAllLines(status).Length);
+            Field<System.Threading.Timer>(shutDown, "TimerShow").Dispose();
+            shutDown.Dispose();
         }
 
         [Fact]
@@ -137,6 +153,18 @@ namespace CsTests
             }
             Assert.Equal("第3題的原始檔", File.ReadAllText(modSystem.examinee.FileRouteAdd + "/WDA03/reload/WDA03.txt").Trim());
             Assert.False(Directory.Exists(modSystem.examinee.FileRouteAdd + "/WDA02/reload"));
+
+            // With the server's package address down, the reload says so and returns Cancel.
+            modSystem.myConfig.sGetExamZipFile = "http://127.0.0.1:18099/api/FileAccess/GetExamZipFile";
+            var failed = new frmReload(5, modSystem.examinee.DIRADD, temp + "failed\\", modSystem.examinee.FileRouteAdd);
+            failed.Show();
+            using (var dialogs = new Dialogs(DialogResult.OK))
+            {
+                Handler(failed, "btnOK_Click");
+                Assert.True(PumpUntil(() => failed.IsDisposed || !failed.Visible));
+                Assert.StartsWith("原始檔下載失敗：", dialogs.Seen.Single());
+            }
+            Assert.Equal(DialogResult.Cancel, failed.DialogResult);
         }
     }
 }

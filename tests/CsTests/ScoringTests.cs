@@ -47,6 +47,9 @@ namespace CsTests
             Assert.Equal(new[] { "80", passed }, modSystem.examData.GetFinalScore("31", course, 45, 50, false));
             Assert.Equal(new[] { "0", failed }, modSystem.examData.GetFinalScore("32", -10, 45, -3, false));
             Assert.Equal(new[] { "70", failed }, modSystem.examData.GetFinalScore("22", course, 69.5, 0, true));
+            // Points that a float cannot hold exactly: 2 right at 0.7, 2 wrong at 0.1.
+            modSystem.examinee.COURSEDIS = "100,0.7,0.1";
+            Assert.Equal(1.2, modSystem.examData.GetScore_Course(modSystem.examinee), 10);
         }
 
         [Fact]
@@ -73,6 +76,11 @@ namespace CsTests
             // 3.135 is within 0.01 of 3.14; "excel" is wrong and costs a quarter of 20.
             Assert.Equal(new double[] { 20, -5 }, modSystem.examData.ListCSFAPTest.Select(t => t.FinalScore));
             Assert.Equal(15, modSystem.examData.GetScore_Skill3(modSystem.examinee));
+            // An answer past decimal's range leaves its item unscored; the next is still scored.
+            foreach (CSFAPTest t in modSystem.examData.ListCSFAPTest) t.FinalScore = 0;
+            modSystem.examData.ListCSFAPTest[0].ExamineeAnswer = "1e30";
+            CallPrivate(new frmMainFlow(), "DoFillBlankScoring");
+            Assert.Equal(new double[] { 0, -5 }, modSystem.examData.ListCSFAPTest.Select(t => t.FinalScore));
         }
 
         [Fact]

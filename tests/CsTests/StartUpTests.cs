@@ -1,4 +1,6 @@
+using System;
 using System.IO;
+using System.Linq;
 using DORTAVEL;
 using Xunit;
 using static CsTests.ClientDomain;
@@ -28,6 +30,12 @@ namespace CsTests
             frmSplash.Initialize();
             Assert.Equal("Login", modSystem.myResource.GetString("FORM_Login", "BTN_OK"));
             Assert.EndsWith("SystemName_Single-en.jpg", modSystem.myConfig.sLOGOFile);
+
+            // A setting that cannot be read fails the start-up and leaves no decrypted copy behind.
+            string[] temp = Directory.GetFiles(Path.GetTempPath());
+            PrepareIni("ExamClient/TestVersion=one");
+            Assert.Throws<FormatException>(() => new SystemConfig());
+            Assert.Empty(Directory.GetFiles(Path.GetTempPath()).Except(temp));
         }
     }
 }

@@ -37,6 +37,9 @@ namespace NetFwTypeLib
 	[ComImport, TypeIdentifier, Guid("174A0DDA-E9F9-449D-993B-21AB667CA456")]
 	public interface INetFwProfile
 	{
+		/// <summary>Keeps the slot of the profile type (DispId 1), which comes first in the vtable.</summary>
+		void _VtblGap1_1();
+
 		/// <summary>
 		/// Reads or switches the firewall state of the current profile returned by INetFwPolicy.
 		/// </summary>

@@ -270,9 +270,9 @@ namespace DORTAVEL.Service
                 //循序為 滿分 對 錯;
                 string[] splitCourseDis = examinee.COURSEDIS.Split(new char[] { ',' });
 
-                dCoursePoints = Convert.ToSingle(splitCourseDis[0]);
-                mCourseSpillage1 = Convert.ToSingle(splitCourseDis[1]);
-                mCourseSpillage2 = Convert.ToSingle(splitCourseDis[2]);
+                dCoursePoints = Convert.ToDouble(splitCourseDis[0]);
+                mCourseSpillage1 = Convert.ToDouble(splitCourseDis[1]);
+                mCourseSpillage2 = Convert.ToDouble(splitCourseDis[2]);
 
                 int iCourseGot = 0;
                 int iCourseLost = 0;
