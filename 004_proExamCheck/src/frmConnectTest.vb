@@ -267,6 +267,13 @@ Public Class frmConnectTest
         ListView1.Enabled = True
         btnOK.Enabled = True
 
+        ' A worker that failed has no result to read: its error is shown and the list stays open.
+        If e.Error IsNot Nothing Then
+            MessageBox.Show(e.Error.Message & "。", cExeProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            ToolStripStatusLabel1.Text = "請選擇教師機..."
+            Exit Sub
+        End If
+
         Dim ob As StateObject = e.Result
 
         If ob.bSuccess Then

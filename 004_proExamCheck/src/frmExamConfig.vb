@@ -24,10 +24,9 @@ Public Class frmExamConfig
                             Case Else
                                 cboProject.Items.Add(SECTIONNAME)
                                 optInitialize.Items.Add(SECTIONNAME)
-                                ' sDefaultLogo was uppercased but SECTIONNAME was not. The startup
-                                ' logo is preselected only when the section header in the file is
-                                ' written in uppercase.
-                                If sDefaultLogo = SECTIONNAME Then
+                                ' Both names are compared uppercased, so a section header in any case
+                                ' preselects the startup logo.
+                                If sDefaultLogo = UCase(SECTIONNAME) Then
                                     optInitialize.Text = SECTIONNAME
                                 End If
                         End Select

@@ -30,7 +30,8 @@ Public Class frmLocalChecker
     Dim bCheckOfficeActivated As Boolean
     Dim bCheckAccessOLEDBBit As Boolean
     Dim bDHTMLed As Boolean
-    Dim bBeActivated As Boolean
+    ' Stays True unless an edition whose activation is checked is not activated.
+    Dim bBeActivated As Boolean = True
 
     Dim iLoop As Integer
     Dim sbInput As StringBuilder
@@ -124,12 +125,14 @@ Public Class frmLocalChecker
             ' written above.
             Me.WriteResult(bShow, sbInput, "", "Office Activation：", "取消檢查")
           Else
-            bBeActivated = objCSF_O.BeOfficeActivated(iLoop)
-            Me.WriteResult(False, sbInput, "Office_Activation", "", IIf(bBeActivated, "YES", "NO"))
-            Me.WriteResult(bShow, sbInput, "", "Office Activation：", IIf(bBeActivated, "已啟用", "未啟用"))
-            ' bBeActivated is overwritten per edition, so the later recommendation reflects the
-            ' last one checked. bResult keeps any failure.
-            If bBeActivated = False Then bResult = False
+            Dim bActivated As Boolean = objCSF_O.BeOfficeActivated(iLoop)
+            Me.WriteResult(False, sbInput, "Office_Activation", "", IIf(bActivated, "YES", "NO"))
+            Me.WriteResult(bShow, sbInput, "", "Office Activation：", IIf(bActivated, "已啟用", "未啟用"))
+            ' bBeActivated and bResult keep any edition that is not activated.
+            If bActivated = False Then
+              bBeActivated = False
+              bResult = False
+            End If
           End If
           'AccessOLEDB_BitVersion是否"相符"
           If objCSF_W.IS_x64_OS And objCSF_O.AccessOLEDB_BitVersion = "x64" Then
@@ -185,8 +188,6 @@ Public Class frmLocalChecker
       sbInput = Nothing
     End Try
     If bShow = True Then
-      ' With activation checking off, bBeActivated stays False, so this header can appear. The
-      ' check at 331 still leaves out the Office message.
       If objCSF_W.bEnabledUAC Or Not bBeActivated Or Not bDHTMLed Or Not bCheckAccessOLEDBBit Then
         Me.WriteResult(bShow, sbInput, "", "建議事項", "==================================================================")
         If objCSF_W.bEnabledUAC Then

@@ -357,8 +357,8 @@ Module modPublic
                         End If
                         If sUnlockerPath <> "" AndAlso My.Computer.FileSystem.FileExists(sUnlockerPath) Then
                             ' Unlocker is started hidden with /S, and this program does not wait
-                            ' for it.
-                            Shell("""" & sUnlockerPath & """ " & cLCaseArgs & " /S", AppWinStyle.Hide, False)
+                            ' for it. The path is quoted, so one with spaces stays one argument.
+                            Shell("""" & sUnlockerPath & """ """ & cLCaseArgs & """ /S", AppWinStyle.Hide, False)
                         End If
                     End If
                 Case "/officeactivated"

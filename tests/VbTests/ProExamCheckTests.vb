@@ -61,12 +61,12 @@ Public Class SwitchTests
     Public Sub UnlockStartsTheUnlockerWithTheLowercasedPath()
         Dim log = IO.Path.Combine(AppDir, "Unlocker", "x64", "Unlocker.log")
         IO.File.Delete(log)
-        Assert.True(Ends(Run("/unlock", "C:\Exam\ANS\Q01"), 20000))
+        Assert.True(Ends(Run("/unlock", "C:\Exam Files\ANS\Q01"), 20000))
         For i = 1 To 50
             If IO.File.Exists(log) Then Exit For
             Thread.Sleep(100)
         Next
-        Assert.Equal("c:\exam\ans\q01 /S", IO.File.ReadAllText(log).Trim())
+        Assert.Equal("c:\exam files\ans\q01 /S", IO.File.ReadAllText(log).Trim())
     End Sub
 
     <Fact>
