@@ -81,7 +81,6 @@ namespace NetworkExam
                     // the log.
                     if (i < 4)
                     {
-                        i++;
                         Thread.Sleep(1000);
                         continue;
                     }
@@ -220,7 +219,7 @@ namespace NetworkExam
                         // archive is still deleted.
                         if (oFile.Length > 0)
                         {
-                            Common.DoExtract(sLocalFile, sLocalPath, "");
+                            Common.DoExtract(sLocalFile, sPath, "");
                             _Log.WriteLog("DownloadANSFile : (finish) upzip " + sLocalFile);
                         }
 
@@ -231,7 +230,9 @@ namespace NetworkExam
                 }
                 catch (Exception oExc)
                 {
-                    _Log.WriteLogAndThrowException("DownloadANSFile : " + oExc.Message);
+                    // The first two failures are tried again; the third is thrown.
+                    if (i < 2) _Log.WriteLog("DownloadANSFile : " + oExc.Message);
+                    else _Log.WriteLogAndThrowException("DownloadANSFile : " + oExc.Message);
                 }
             }
         }
@@ -276,7 +277,8 @@ namespace NetworkExam
                 }
                 catch (Exception oExc)
                 {
-                    _Log.WriteLogAndThrowException("DownloadExamFile(Retry=" + i.ToString() + ") : " + oExc.Message);
+                    if (i < 2) _Log.WriteLog("DownloadExamFile(Retry=" + i.ToString() + ") : " + oExc.Message);
+                    else _Log.WriteLogAndThrowException("DownloadExamFile(Retry=" + i.ToString() + ") : " + oExc.Message);
                 }
             }
         }
@@ -309,7 +311,8 @@ namespace NetworkExam
                 }
                 catch (Exception oExc)
                 {
-                    _Log.WriteLogAndThrowException("DownloadExamImageByFileName(Retry=" + i.ToString() + ") : " + oExc.Message);
+                    if (i < 2) _Log.WriteLog("DownloadExamImageByFileName(Retry=" + i.ToString() + ") : " + oExc.Message);
+                    else _Log.WriteLogAndThrowException("DownloadExamImageByFileName(Retry=" + i.ToString() + ") : " + oExc.Message);
                 }
             }
         }
@@ -342,7 +345,7 @@ namespace NetworkExam
                         FileInfo oFile = new FileInfo(sLocalFile);
                         if (oFile.Length > 0)
                         {
-                            Common.DoExtract(sLocalFile, sLocalPath, "");
+                            Common.DoExtract(sLocalFile, sPath, "");
                             _Log.WriteLog("DownloadExamFile : (finish) upzip " + sLocalFile);
                         }
                         File.Delete(sLocalFile);
@@ -351,7 +354,8 @@ namespace NetworkExam
                 }
                 catch (Exception oExc)
                 {
-                    _Log.WriteLogAndThrowException("DownloadExamFile(Retry=" + i.ToString() + ") : " + oExc.Message);
+                    if (i < 2) _Log.WriteLog("DownloadExamFile(Retry=" + i.ToString() + ") : " + oExc.Message);
+                    else _Log.WriteLogAndThrowException("DownloadExamFile(Retry=" + i.ToString() + ") : " + oExc.Message);
                 }
             }
         }
@@ -385,7 +389,8 @@ namespace NetworkExam
                 }
                 catch (Exception oExc)
                 {
-                    _Log.WriteLogAndThrowException("DownloadDATFile(Retry=" + i.ToString() + ") : " + oExc.Message);
+                    if (i < 2) _Log.WriteLog("DownloadDATFile(Retry=" + i.ToString() + ") : " + oExc.Message);
+                    else _Log.WriteLogAndThrowException("DownloadDATFile(Retry=" + i.ToString() + ") : " + oExc.Message);
                 }
             }
         }
@@ -918,7 +923,8 @@ namespace NetworkExam
                 }
                 catch (Exception oExc)
                 {
-                    _Log.WriteLogAndThrowException("DownloadUpdateFile(Retry=" + i.ToString() + ") : " + oExc.Message);
+                    if (i < 2) _Log.WriteLog("DownloadUpdateFile(Retry=" + i.ToString() + ") : " + oExc.Message);
+                    else _Log.WriteLogAndThrowException("DownloadUpdateFile(Retry=" + i.ToString() + ") : " + oExc.Message);
                 }
             }
         }

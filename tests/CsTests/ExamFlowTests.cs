@@ -76,6 +76,11 @@ namespace CsTests
             string zip = Path.Combine(ServerFixture.NewFolder(), "A123456789Score_0932.7z");
             Assert.False(flow.UploadANSFile("http://127.0.0.1:18099/api/FileAccess/UploadANSFile", Filter("A123456789Score_0932.7z"), zip, fx.ClientRoot, 1, null, 1));
             Assert.True(File.Exists(zip));
+            // So do the push retry of that archive and the push of today's logs.
+            Assert.False(flow.UploadANSFileRetry("http://127.0.0.1:18099/api/FileAccess/UploadANSFile", Filter("A123456789Score_0932.7z"), zip, 1));
+            var log = new LOG { LogDirectoryPath = ServerFixture.NewFolder() };
+            log.WriteLog("a line of today");
+            Assert.False(new ExamFlow(log).UploadLogFile("http://127.0.0.1:18099/api/FileAccess/UploadANSFile", Filter("A123456789LOG_127.0.0.1.7z"), Path.Combine(ServerFixture.NewFolder(), "A123456789LOG_127.0.0.1.7z"), 1));
             Assert.True(flow.bManagerAvailable(url + "api/Login/LoginAvailable"));
             Assert.True(flow.SendExamStatus(url + "api/Login/ReportClientStatus/", new ClientStatusFilter { ID = "A123456789", ClientStatus = 2 }));
             Assert.Contains("A123456789\t", File.ReadAllText(Path.Combine(fx.Store, "status.log")));
@@ -99,6 +104,13 @@ namespace CsTests
             Assert.True(flow.UploadDATFile(url + "api/FileAccess/UploadDATFile", Filter("A123456789_20261215course.dat", "http://127.0.0.1:18081/20261215course.dat")));
             flow.DownloadDATFile(url + "api/FileAccess/GetSCRDATFile", "1151215\\A123456789_20261215course.dat", dat);
             Assert.Equal("uploaded answers", File.ReadAllText(dat));
+        }
+
+        [Fact]
+        public void AnAnswerPackageWithoutALocalPathGoesToTheDefaultFolder()
+        {
+            flow.DownloadANSFile(url + "api/FileAccess/GetANSZipFile", "TQC+WD6", "");
+            Assert.True(File.Exists(AppDomain.CurrentDomain.BaseDirectory + "ANS\\WDA01\\WDA01.txt"));
         }
 
         [Fact]
