@@ -509,9 +509,8 @@ namespace DORTAVEL
                             throw new Exception("UploadFileAsync() return false.");
                     }
                     else {
-                        // The return value is ignored here, so only an exception is logged as a
-                        // failure.
-                        modSystem.examFlow.UploadScoreReport(modSystem.myConfig.sUploadScoreReport, vFilter);
+                        if (!modSystem.examFlow.UploadScoreReport(modSystem.myConfig.sUploadScoreReport, vFilter))
+                            throw new Exception("UploadScoreReport() return false.");
                         modSystem.myLog.WriteLog("v UploadScoreReport from " + vFilter.SourcePath + " (local: " + sFilePath + ")");
                     }
                 }
@@ -734,8 +733,9 @@ namespace DORTAVEL
 
             }
             catch (Exception e) {
-                // Failures are only logged and never reach the caller.
+                // Failures are logged and passed on, so the caller can try again.
                 modSystem.myLog.WriteLog("Fail to UploadDATFile：" + e.Message);
+                throw;
             }
         }
 

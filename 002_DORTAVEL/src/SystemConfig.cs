@@ -99,7 +99,7 @@ namespace DORTAVEL
             {
                 // The ini file is stored encrypted; the decrypted text goes to a temporary file
                 // because every setting below is read by file path.
-                File.WriteAllText(tmpFilePath, Common.StringDecrypt(sC), System.Text.Encoding.ASCII);
+                File.WriteAllText(tmpFilePath, Common.StringDecrypt(sC), System.Text.Encoding.UTF8);
 
                 // A TestVersion that is not a whole number makes Convert.ToInt32 throw, and the
                 // constructor fails.

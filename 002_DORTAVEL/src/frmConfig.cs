@@ -183,6 +183,7 @@ namespace DORTAVEL
 				string sServerURL = modSystem.myConfig.sServerURL;
 				string sLocalPort = modSystem.myConfig.sLocalPort;
 				string sDefaultLogo = modSystem.myConfig.sDefaultLogo;
+				string sUILanguage = modSystem.myConfig.sUILanguage;
 				int mUploadMethod = modSystem.myConfig.mUploadMethod;
 				try
 				{
@@ -202,6 +203,7 @@ namespace DORTAVEL
 					modSystem.myConfig.sServerURL = sServerURL;
 					modSystem.myConfig.sLocalPort = sLocalPort;
 					modSystem.myConfig.sDefaultLogo = sDefaultLogo;
+					modSystem.myConfig.sUILanguage = sUILanguage;
 					modSystem.myConfig.mUploadMethod = mUploadMethod;
 					this.Cursor = Cursors.Default;
 					modSystem.myLog.WriteLog("frmConfig.btnOK_Click() : " + exception2.Message);
@@ -242,7 +244,7 @@ namespace DORTAVEL
 			string path = AppDomain.CurrentDomain.BaseDirectory + @"DortaVel.ini";
 			string str2 = File.ReadAllText(path, Encoding.ASCII);
 			string tempFileName = Path.GetTempFileName();
-			File.WriteAllText(tempFileName, DortaVelCommon.Common.StringDecrypt(str2), Encoding.ASCII);
+			File.WriteAllText(tempFileName, DortaVelCommon.Common.StringDecrypt(str2), Encoding.UTF8);
 			DortaVelCommon.Common.SetExamSetting("WebAPI", "MainURL", modSystem.myConfig.sServerURL, tempFileName);
 			if (this._ProcessType != 1)
 			{
@@ -255,7 +257,8 @@ namespace DORTAVEL
 			}
 			// The edited temp file is read back after all SetExamSetting calls, so the order
 			// matters: every setting must be written first.
-			str2 = File.ReadAllText(tempFileName, Encoding.ASCII);
+			str2 = File.ReadAllText(tempFileName, Encoding.UTF8);
+			File.Delete(tempFileName);
 			File.WriteAllText(path, DortaVelCommon.Common.StringEncrypt(str2), Encoding.ASCII);
 			if (this._ProcessType != 1)
 			{
@@ -295,7 +298,10 @@ namespace DORTAVEL
 			string sServerURL = modSystem.myConfig.sServerURL;
 			if (sServerURL != "")
 			{
-				sServerURL = sServerURL.Replace("http://", "");
+				if (sServerURL.ToLower().StartsWith("http://"))
+				{
+					sServerURL = sServerURL.Substring(7);
+				}
 				if (sServerURL != "")
 				{
 					// Drops the final character. This relies on SaveServerName always appending

@@ -370,6 +370,8 @@ namespace DORTAVEL
                 {
                     modSystem.myLog.WriteLog("frmEnd_Shown: GenerateScorepaper() " + ex3.Message);
                     MessageBox.Show("GenerateScorepaper(): " + ex3.Message, modSystem.myResource.GetString("APPLICATION", "AppName"), MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                    // A failed score paper is done with too, so the screen still closes.
+                    if (modSystem.myConfig.mTestVersion == 1) _bScorePaperDone = true;
                 }
             }
 
@@ -808,6 +810,8 @@ namespace DORTAVEL
             // frmEnd_Resize.
             this.labMessage.Left = (this.Width - this.labMessage.Width) / 2;
             this.labMessage.Top = (this.Height - this.labMessage.Height) / 2;
+
+            panel1.Left = labMessage.Left + labMessage.Width - panel1.Width;
 
             this.labWarning.Left = this.labMessage.Left;
             this.labWarning.Top = this.labMessage.Top + this.labMessage.Height + 5;

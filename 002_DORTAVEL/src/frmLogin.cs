@@ -28,7 +28,7 @@ namespace DORTAVEL
 
             using (FileStream fs = File.OpenRead(modSystem.myConfig.sLOGOFile))
             {
-                picSystemName.BackgroundImage = Image.FromStream(fs);
+                picSystemName.BackgroundImage = new Bitmap(Image.FromStream(fs));
                 fs.Close();
             };
 
@@ -105,6 +105,7 @@ namespace DORTAVEL
                 {
                     btnCancel.PerformClick();
                 }
+                dlgConfig.Dispose();
             }
         }
 
@@ -180,6 +181,7 @@ namespace DORTAVEL
                     sExamWorkerPWD = "";
                     btnCancel.PerformClick();
                 }
+                dlgConfig.Dispose();
             }
         }
         private void txtExamWorkerPWD_KeyDown(object sender, KeyEventArgs e)
@@ -507,7 +509,7 @@ namespace DORTAVEL
                             ChangeBackground(modSystem.myConfig.sBackgroundImageFile);
                             using (FileStream fs = File.OpenRead(modSystem.myConfig.sLOGOFile))
                             {
-                                picSystemName.BackgroundImage = Image.FromStream(fs);
+                                picSystemName.BackgroundImage = new Bitmap(Image.FromStream(fs));
                                 fs.Close();
                             };
 
@@ -622,7 +624,7 @@ namespace DORTAVEL
                     if (sURL != "")
                     {
                         sURL = sURL.Replace("http://", "");
-                        if (sURL != "")
+                        if (sURL.EndsWith("/"))
                             sURL = sURL.Substring(0, sURL.Length-1);
                         if (sURL != "" && sURL.LastIndexOf(":") > 0)
                             sURL=sURL.Substring(0, sURL.LastIndexOf(":"));
@@ -691,6 +693,7 @@ namespace DORTAVEL
                 timer1.Interval = 1;
                 timer1.Enabled = true;
             }
+            dlgConfig.Dispose();
         }
         /// <summary>
         /// Only a user close, such as Alt+F4, is blocked unless OK or Cancel has set bCloseSystem.

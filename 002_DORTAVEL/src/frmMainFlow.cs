@@ -243,9 +243,8 @@ namespace DORTAVEL
                     var scoreLog = Path.Combine(Application.StartupPath, "T3OASCORE.LOG");
                     if (System.IO.File.Exists(scoreLog))
                     {
-                        // File.Copy without overwrite throws if Score.txt already exists. The
-                        // catch below logs that and scoring continues.
-                        System.IO.File.Copy(scoreLog, Path.Combine(modSystem.examinee.FileRouteAdd, "Score.txt"));
+                        // A Score.txt from an earlier scoring is replaced.
+                        System.IO.File.Copy(scoreLog, Path.Combine(modSystem.examinee.FileRouteAdd, "Score.txt"), true);
                     }
                 } 
             }
@@ -256,13 +255,15 @@ namespace DORTAVEL
             
 
             // i only grows on failure, so there are at most three tries, one second apart. After
-            // the third failure the method goes on without the upload and does not throw.
+            // the third failure the scores are still fetched, then the failure is thrown.
+            bool bUploaded = false;
             for (int i = 1; i <= 3; )
             {
                 //上传ANS ：
                 try
                 {
                     modSystem.examData.UploadOAANSFile("ANS.MDB", modSystem.myConfig.mUploadMethod);
+                    bUploaded = true;
                     break;
                 }
                 catch (Exception ex)
@@ -302,6 +303,11 @@ namespace DORTAVEL
             catch (Exception ex)
             {
                 modSystem.myLog.WriteLog("Fail to ClientGetOAANS : " + ex.Message);
+            }
+
+            if (!bUploaded)
+            {
+                throw new Exception("UploadOAANS failed three times.");
             }
         }
 

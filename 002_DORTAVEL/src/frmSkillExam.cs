@@ -68,11 +68,11 @@ namespace DORTAVEL
             {
                 if (modSystem.mySubject.sBrowserButtonImage != "")
                 {
-                    // The stream is read fully before it is closed, so the image does not keep the
-                    // file open afterwards.
+                    // A copy of the image is kept, so it needs neither the stream nor the file once
+                    // they are closed.
                     using (System.IO.FileStream fs = System.IO.File.OpenRead(modSystem.mySubject.sBrowserButtonImage))
                     {
-                        this.tsbAppInventor.Image = System.Drawing.Image.FromStream(fs);
+                        this.tsbAppInventor.Image = new System.Drawing.Bitmap(System.Drawing.Image.FromStream(fs));
                         fs.Close();
                     }
                 }

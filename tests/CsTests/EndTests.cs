@@ -38,7 +38,7 @@ namespace CsTests
         }
 
         [Fact]
-        public void TheEndScreenOffersTheScoreReports() => Run(EndScreen);
+        public void TheEndScreenOffersTheScoreReportsAndClosesWhenTheyFail() => Run(EndScreen);
 
         static void EndScreen()
         {
@@ -49,6 +49,18 @@ namespace CsTests
             Assert.True(Field<Button>(end, "btnViewScoreReport").Visible);
             Field<System.Threading.Timer>(end, "TimerWork")?.Dispose();
             end.Hide();
+
+            // Report templates that are missing: after the message, Ctrl+F12 still closes the screen.
+            PrepareIni("ExamClient/ReportSourceFolder=" + ServerFixture.NewFolder());
+            var failed = new frmEnd(false);
+            using (var dialogs = new Dialogs(DialogResult.OK))
+            {
+                failed.Show();
+                Assert.True(PumpUntil(() => Field<Label>(failed, "labWarning").Text == ""));
+                Assert.Single(dialogs.Seen);
+            }
+            failed.GetType().GetMethod("Control_KeyDown", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(failed, new object[] { null, new KeyEventArgs(Keys.F12 | Keys.Control) });
+            Assert.True(failed.IsDisposed || !failed.Visible);
         }
 
         [Fact]

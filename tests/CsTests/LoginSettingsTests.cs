@@ -196,7 +196,7 @@ namespace CsTests
             // A server address with a path.
             PrepareIni("WebAPI/MainURL=" + ServerFixture.Url + "exam/");
             frmSplash.Initialize();
-            string image = Path.Combine(Path.GetTempPath(), "school.png");
+            string image = Path.Combine(Path.GetTempPath(), "學校.png");
             File.Copy(app + "BMP/CSF.jpg", image, true);
 
             var config = new frmConfig((int)myEnumerator.ConfigFormStartPage.Normal);
@@ -209,8 +209,8 @@ namespace CsTests
             File.WriteAllText(ini, Common.StringDecrypt(File.ReadAllText(app + "DortaVel.ini")));
             Assert.Equal("18083", Common.GetExamSetting("ExamClient", "LocalPort", "", ini));
             Assert.Equal(ServerFixture.Url + "exam/", Common.GetExamSetting("WebAPI", "MainURL", "", ini));
-            Assert.True(File.Exists(app + "BMP/UserDefined/school.png"));
-            Assert.Equal(app + "BMP\\UserDefined\\school.png", modSystem.myConfig.sBackgroundImageFile);
+            Assert.True(File.Exists(app + "BMP/UserDefined/學校.png"));
+            Assert.Equal(app + "BMP\\UserDefined\\學校.png", modSystem.myConfig.sBackgroundImageFile);
             Assert.Contains("\"@@127.0.0.1\",", Common.StringDecrypt(File.ReadAllText(app + "PAC.dat")));
             Assert.False(File.Exists(app + "PAC.txt"));
             string service = File.ReadAllText("/opt/CSF/DortaVelService/DortaVelService.exe.config");
@@ -218,7 +218,7 @@ namespace CsTests
             Assert.Contains("value=\"18083\"", service);
             Assert.True(WSFunctions.IsServiceRunning("DortaVelService"));
             WSFunctions.StopService("DortaVelService");
-            File.Delete(app + "BMP/UserDefined/school.png");
+            File.Delete(app + "BMP/UserDefined/學校.png");
         }
 
         [Fact]

@@ -97,6 +97,11 @@ namespace CsTests
             Assert.Contains("第1題 20/20", File.ReadAllText(App + "T3OASCORE.LOG"));
             Assert.True(File.Exists(Path.Combine(Store, "uploadoaans", "ANS.MDB")));
             Assert.Equal(20, modSystem.examData.GetScore_Skill(modSystem.examinee));
+
+            // An upload that fails three times still leaves the scores, then reaches the caller.
+            modSystem.myConfig.sUploadOAANS = "http://127.0.0.1:18099/api/FileAccess/UploadOAANS";
+            Assert.Throws<System.Reflection.TargetInvocationException>(() => CallPrivate(new frmMainFlow(), "DoSkillScoring"));
+            Assert.Equal(20, modSystem.examData.GetScore_Skill(modSystem.examinee));
         }
 
         [Fact]
