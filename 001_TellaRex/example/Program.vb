@@ -11,8 +11,8 @@ Module Program
         Next
 
         Dim objComponent As New clsComponentChecker
-        For lvI = 0 To CInt(objComponent.FrmaeworkVersionCount) - 1
-            Console.WriteLine("Framework " & objComponent.FrmaeworkVersion(lvI) & ": " & objComponent.FrameworkProductName(lvI) & " at " & objComponent.FrameworkInstallPath(lvI))
+        For lvI = 0 To CInt(objComponent.FrameworkVersionCount) - 1
+            Console.WriteLine("Framework " & objComponent.FrameworkVersion(lvI) & ": " & objComponent.FrameworkProductName(lvI) & " at " & objComponent.FrameworkInstallPath(lvI))
         Next
         For lvI = 0 To CInt(objComponent.ComponentCount) - 1
             Console.WriteLine("Component " & objComponent.ComponentProductName(lvI) & ": " & objComponent.ComponentKeyNodeValue(lvI))

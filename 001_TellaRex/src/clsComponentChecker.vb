@@ -22,16 +22,16 @@ Public Class clsComponentChecker
 
     '取得Framework資訊時需要的變數；註：因為一台Server可以安裝多個Framework，故需以陣列記錄
     Dim _ConfigFrameworkCount As Integer = 0
-    Private _ConfigFrameworkArray() As tryeConfig
-    Dim _FrmaeworkVersionCount As Integer = 0
+    Private _ConfigFrameworkArray() As typeConfig
+    Dim _FrameworkVersionCount As Integer = 0
     ''' <summary>
     ''' Starts with one slot so ReDim Preserve can extend it. Entries beyond the count are unused.
     ''' </summary>
-    Private _FrmaeworkVersionArray(0) As typeComponent
+    Private _FrameworkVersionArray(0) As typeComponent
 
     '需比對的component
     Dim _ConfigCount As Integer = 0
-    Private _ConfigArray() As tryeConfig
+    Private _ConfigArray() As typeConfig
     Dim _ComponentCount As Integer = 0
     Private _ComponentArray(0) As typeComponent
 #End Region
@@ -82,22 +82,22 @@ Public Class clsComponentChecker
 
 #End Region
 #Region "Framework ============================================================================="
-    Public ReadOnly Property FrmaeworkVersionCount() As String
+    Public ReadOnly Property FrameworkVersionCount() As String
         Get
-            Return _FrmaeworkVersionCount
+            Return _FrameworkVersionCount
         End Get
     End Property
     ''' <summary>
     ''' Joins the config version names of detected frameworks with "|", for example "2.0|3.5".
     ''' Returns "" when none were detected.
     ''' </summary>
-    Public ReadOnly Property FrmaeworkVersionList() As String
+    Public ReadOnly Property FrameworkVersionList() As String
         Get
             Dim lvReturn As String = ""
             Dim lvI As Integer
-            For lvI = 0 To _FrmaeworkVersionCount - 1
+            For lvI = 0 To _FrameworkVersionCount - 1
                 If lvReturn <> "" Then lvReturn = lvReturn & "|"
-                lvReturn = lvReturn & _FrmaeworkVersionArray(lvI).ConfigVersionName
+                lvReturn = lvReturn & _FrameworkVersionArray(lvI).ConfigVersionName
             Next
             Return lvReturn
         End Get
@@ -110,8 +110,8 @@ Public Class clsComponentChecker
         Get
             Try
                 ' An out-of-range index returns "" instead of throwing.
-                If mIndex >= 0 And mIndex < _FrmaeworkVersionCount Then
-                    Return _FrmaeworkVersionArray(mIndex).ProductName
+                If mIndex >= 0 And mIndex < _FrameworkVersionCount Then
+                    Return _FrameworkVersionArray(mIndex).ProductName
                 Else
                     Return ""
                 End If
@@ -124,11 +124,11 @@ Public Class clsComponentChecker
     ''' 讀取Framework版本名稱
     ''' </summary>
     ''' <value>String</value>
-    Public ReadOnly Property FrmaeworkVersion(ByVal mIndex As Integer) As String
+    Public ReadOnly Property FrameworkVersion(ByVal mIndex As Integer) As String
         Get
             Try
-                If mIndex >= 0 And mIndex < _FrmaeworkVersionCount Then
-                    Return _FrmaeworkVersionArray(mIndex).ConfigVersionName
+                If mIndex >= 0 And mIndex < _FrameworkVersionCount Then
+                    Return _FrameworkVersionArray(mIndex).ConfigVersionName
                 Else
                     Return ""
                 End If
@@ -144,8 +144,8 @@ Public Class clsComponentChecker
     Public ReadOnly Property FrameworkInstallPath(ByVal mIndex As Integer) As String
         Get
             Try
-                If mIndex >= 0 And mIndex < _FrmaeworkVersionCount Then
-                    Return _FrmaeworkVersionArray(mIndex).InstallPath
+                If mIndex >= 0 And mIndex < _FrameworkVersionCount Then
+                    Return _FrameworkVersionArray(mIndex).InstallPath
                 Else
                     Return ""
                 End If
@@ -163,9 +163,9 @@ Public Class clsComponentChecker
         Get
             Try
                 Dim lvI As Integer
-                For lvI = 0 To _FrmaeworkVersionCount - 1
-                    If _FrmaeworkVersionArray(lvI).Version = Version Then
-                        Return _FrmaeworkVersionArray(lvI).InstallPath
+                For lvI = 0 To _FrameworkVersionCount - 1
+                    If _FrameworkVersionArray(lvI).Version = Version Then
+                        Return _FrameworkVersionArray(lvI).InstallPath
                     End If
                 Next
                 Throw New System.Exception("無法讀取Framework安裝路徑 : Version=" & Version & " 未安裝")
@@ -182,8 +182,8 @@ Public Class clsComponentChecker
         Get
             Try
                 Dim lvI As Integer
-                For lvI = 0 To _FrmaeworkVersionCount - 1
-                    If _FrmaeworkVersionArray(lvI).ConfigVersionName = Version Then
+                For lvI = 0 To _FrameworkVersionCount - 1
+                    If _FrameworkVersionArray(lvI).ConfigVersionName = Version Then
                         Return True
                     End If
                 Next
@@ -342,19 +342,19 @@ Public Class clsComponentChecker
     Private Sub GetDHTMLedInformation()
         Try
             '取得CLSID
-            Dim _ClassKey As String = "HKEY_CLASSES_ROOT\DHTMLEdit.DHTMLEdit\CLSID\"
+            Dim mClassKey As String = "HKEY_CLASSES_ROOT\DHTMLEdit.DHTMLEdit\CLSID\"
             ' Reads the default value of the ProgID's CLSID subkey. An empty result leaves every
             ' DHTML field at "".
-            Dim mCLSID As String = My.Computer.Registry.GetValue(_ClassKey, "", "")
+            Dim mCLSID As String = My.Computer.Registry.GetValue(mClassKey, "", "")
             If mCLSID <> "" Then
-                _ClassKey = "HKEY_CLASSES_ROOT\CLSID\" & mCLSID
-                _DHTMLedProductName = My.Computer.Registry.GetValue(_ClassKey, "", "")
+                mClassKey = "HKEY_CLASSES_ROOT\CLSID\" & mCLSID
+                _DHTMLedProductName = My.Computer.Registry.GetValue(mClassKey, "", "")
                 ' An empty name under the native CLSID triggers a second lookup in the 32-bit
                 ' registration view, but only on a 64-bit OS.
                 If _DHTMLedProductName = "" Then
                     If Environment.Is64BitOperatingSystem Then
-                        _ClassKey = "HKEY_CLASSES_ROOT\Wow6432Node\CLSID\" & mCLSID
-                        _DHTMLedProductName = My.Computer.Registry.GetValue(_ClassKey, "", "")
+                        mClassKey = "HKEY_CLASSES_ROOT\Wow6432Node\CLSID\" & mCLSID
+                        _DHTMLedProductName = My.Computer.Registry.GetValue(mClassKey, "", "")
                     End If
                 End If
 
@@ -362,8 +362,8 @@ Public Class clsComponentChecker
                 ' Uses whichever class key was used last. On a 64-bit OS whose native CLSID has no
                 ' name, Version and InprocServer32 come from the Wow6432Node view even if that
                 ' name is also empty.
-                _DHTMLedVersion = My.Computer.Registry.GetValue(_ClassKey & "\Version\", "", "")
-                _DHTMLedInstallPath = My.Computer.Registry.GetValue(_ClassKey & "\InprocServer32\", "", "")
+                _DHTMLedVersion = My.Computer.Registry.GetValue(mClassKey & "\Version\", "", "")
+                _DHTMLedInstallPath = My.Computer.Registry.GetValue(mClassKey & "\InprocServer32\", "", "")
             End If
         Catch ex As Exception
             Throw New System.Exception("GetDHTMLedInformation錯誤:" & ex.Message)
@@ -415,29 +415,29 @@ Public Class clsComponentChecker
                 If mInst = "1" Then
                     ' ReDim Preserve grows the array by exactly one slot for the entry about to be
                     ' filled. The array starts with one empty slot, so its length is not the
-                    ' count; only _FrmaeworkVersionCount says how many entries are valid.
-                    ReDim Preserve _FrmaeworkVersionArray(_FrmaeworkVersionCount)
+                    ' count; only _FrameworkVersionCount says how many entries are valid.
+                    ReDim Preserve _FrameworkVersionArray(_FrameworkVersionCount)
                     mSP = My.Computer.Registry.GetValue(_ConfigFrameworkArray(lvI).hKey, "SP", "")
                     mVersion = My.Computer.Registry.GetValue(_ConfigFrameworkArray(lvI).hKey, "Version", "")
-                    _FrmaeworkVersionArray(_FrmaeworkVersionCount).ConfigVersionName = _ConfigFrameworkArray(lvI).Version
-                    _FrmaeworkVersionArray(_FrmaeworkVersionCount).Version = mVersion
+                    _FrameworkVersionArray(_FrameworkVersionCount).ConfigVersionName = _ConfigFrameworkArray(lvI).Version
+                    _FrameworkVersionArray(_FrameworkVersionCount).Version = mVersion
                     ' For example, Version "3.5.30729.01" with SP "1" gives ".NET Framework
                     ' 3.5.30729.01 (SP1)". With no SP value the suffix is omitted.
-                    _FrmaeworkVersionArray(_FrmaeworkVersionCount).ProductName = ".NET Framework " & mVersion & IIf(mSP <> "", " (SP" & mSP & ")", "")
-                    _FrmaeworkVersionArray(_FrmaeworkVersionCount).InstallPath = My.Computer.Registry.GetValue(_ConfigFrameworkArray(lvI).hKey, "InstallPath", "")
-                    If _FrmaeworkVersionArray(_FrmaeworkVersionCount).InstallPath = "" Then
+                    _FrameworkVersionArray(_FrameworkVersionCount).ProductName = ".NET Framework " & mVersion & IIf(mSP <> "", " (SP" & mSP & ")", "")
+                    _FrameworkVersionArray(_FrameworkVersionCount).InstallPath = My.Computer.Registry.GetValue(_ConfigFrameworkArray(lvI).hKey, "InstallPath", "")
+                    If _FrameworkVersionArray(_FrameworkVersionCount).InstallPath = "" Then
                         ' A config Version of exactly "3.0" uses the fixed folder name "v3.0"
                         ' instead of a name cut from the registry Version.
                         If _ConfigFrameworkArray(lvI).Version = "3.0" Then
-                            _FrmaeworkVersionArray(_FrmaeworkVersionCount).InstallPath = Framework32Path & "v3.0"
+                            _FrameworkVersionArray(_FrameworkVersionCount).InstallPath = Framework32Path & "v3.0"
                         Else
                             ' Mid keeps the first 9 characters of the registry Version. For
                             ' example, "4.0.30319.1" becomes "4.0.30319", giving
                             ' "...\Framework\v4.0.30319".
-                            _FrmaeworkVersionArray(_FrmaeworkVersionCount).InstallPath = Framework32Path & "v" & Mid(mVersion, 1, 9)
+                            _FrameworkVersionArray(_FrameworkVersionCount).InstallPath = Framework32Path & "v" & Mid(mVersion, 1, 9)
                         End If
                     End If
-                    _FrmaeworkVersionCount = _FrmaeworkVersionCount + 1
+                    _FrameworkVersionCount = _FrameworkVersionCount + 1
                 End If
             Next
         Catch ex As Exception
@@ -446,9 +446,9 @@ Public Class clsComponentChecker
     End Sub
 
     ''' <summary>
-    ''' 讀取COmponent資訊
+    ''' 讀取Component資訊
     ''' </summary>
-    Private Sub GetComponentformation()
+    Private Sub GetComponentInformation()
         Dim mValue As String = ""
         Dim lvI As Integer
         Try
@@ -481,7 +481,7 @@ Public Class clsComponentChecker
             GetFrameworkInformation()       '取得Framework資訊
             GetDHTMLedInformation()         '取得Microsoft DHTMLEdit Control資訊
             GetIEInformation()              '讀取IE資訊
-            GetComponentformation()         '讀取COmponent資訊
+            GetComponentInformation()       '讀取Component資訊
         Catch ex As Exception
             Throw New System.Exception("clsComponentChecker初始化發生意外錯誤:" & ex.Message)
         End Try
@@ -492,7 +492,7 @@ Public Class clsComponentChecker
     ''' Shared by framework and component config entries. ComponentName is filled only for
     ''' components.
     ''' </summary>
-    Private Structure tryeConfig
+    Private Structure typeConfig
         Dim Version As String
         Dim ComponentName As String
         Dim hKey As String

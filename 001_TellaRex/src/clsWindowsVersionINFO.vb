@@ -89,10 +89,10 @@ Public Class clsWindowsVersionINFO
     End Structure
 
     'LsaCompatibilityLevel 值
-    Private Const USE_LM_NTLM As Integer = 0
     ''' <summary>
     ''' These map the LMCompatibilityLevel registry values 0 to 5 to the descriptions below.
     ''' </summary>
+    Private Const USE_LM_NTLM As Integer = 0
     Private Const USE_NTLMv2 As Integer = 1
     Private Const ONLY_NTLM As Integer = 2
     Private Const ONLY_NTLMv2 As Integer = 3

@@ -18,7 +18,7 @@ Public Class ComponentCheckerTests
         SetValue(ACE & "\Engines", "SystemDB", "")
 
         Dim c As New clsComponentChecker
-        Assert.Equal("3.5|4.0", c.FrmaeworkVersionList)
+        Assert.Equal("3.5|4.0", c.FrameworkVersionList)
         Assert.Equal(".NET Framework 3.5.30729.01 (SP1)", c.FrameworkProductName(0))
         Assert.Equal(".NET Framework 4.8.04084", c.FrameworkProductName(1))
         Assert.Equal("C:\Windows\Microsoft.NET\Framework64\v4.0.30319\", c.FrameworkInstallPath("4.8.04084"))
@@ -30,7 +30,7 @@ Public Class ComponentCheckerTests
 
         SetValue(NDP & "\v3.5", "Install", 0)
         c = New clsComponentChecker
-        Assert.Equal("4.0", c.FrmaeworkVersionList)
+        Assert.Equal("4.0", c.FrameworkVersionList)
         Assert.False(c.FrameworkBeInstall("3.5"))
         Assert.Throws(Of Exception)(Function() c.FrameworkInstallPath("3.5.30729.01"))
     End Sub
