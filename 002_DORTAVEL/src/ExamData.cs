@@ -23,7 +23,7 @@ namespace DORTAVEL
         public String ExamPaperFile = "";
         public String ExamImageFolder = "";
         public String DATFileNameCourse = "";
-        public String DATFileNameSKill = "";
+        public String DATFileNameSkill = "";
 
         #endregion 成員
 
@@ -35,7 +35,7 @@ namespace DORTAVEL
             // runs past midnight still reads, writes and deletes the files named for the start
             // date.
             DATFileNameCourse = DateTime.Now.ToString("yyyyMMdd") + "course.dat";
-            DATFileNameSKill = DateTime.Now.ToString("yyyyMMdd") + "skill.dat";
+            DATFileNameSkill = DateTime.Now.ToString("yyyyMMdd") + "skill.dat";
         }
 
         #endregion 建構子
@@ -490,7 +490,7 @@ namespace DORTAVEL
                     if (!File.Exists(sFilePath))
                         continue;
 
-                    String sFineName = Path.GetFileName(sFilePath);
+                    String sFileName = Path.GetFileName(sFilePath);
 
                     UploadANSFilter vFilter = new UploadANSFilter();
                     vFilter.PID = modSystem.examinee.PID;
@@ -498,7 +498,7 @@ namespace DORTAVEL
                     vFilter.ExamNo = modSystem.examinee.EXAMNO;
                     vFilter.ExamPaperNo = modSystem.mySubject.ExamPaperNo;
                     vFilter.DIRADD = modSystem.examinee.DIRADD;
-                    vFilter.FileName = sFineName;
+                    vFilter.FileName = sFileName;
                     // The URL points into a HistoryBackup folder named for today's date. The
                     // report must already sit in that folder when the server fetches it.
                     vFilter.SourcePath = @"http://" + modSystem.myConfig.sLocalIP + ":" + modSystem.myConfig.sLocalPort + @"/HistoryBackup/" + DateTime.Now.ToString("yyyy-MM-dd") + @"/" +vFilter.FileName;
@@ -525,7 +525,7 @@ namespace DORTAVEL
         /// 以 CSF 預設公式 計算學科分數 - 同一份試卷
         /// </summary>
         public double GetScore_Course(Examinee examinee) {
-            double tmpScore = 0, tmpErpMinusScore = 0, tmpDefinedScore = 0;
+            double tmpScore = 0, tmpErrMinusScore = 0, tmpDefinedScore = 0;
             //根據公式計分
             try {
                 // A failure anywhere in this block is logged and the method returns 0, the same
@@ -535,10 +535,10 @@ namespace DORTAVEL
                 // the catch turns into a returned score of 0.
                 Convert.ToSingle(ScoreList[0]);
                 tmpDefinedScore = Convert.ToDouble(ScoreList[1]);
-                tmpErpMinusScore = Convert.ToDouble(ScoreList[2]);
+                tmpErrMinusScore = Convert.ToDouble(ScoreList[2]);
 
                 int nOkItem = 0, nNgItem = 0, nNoItem = 0;
-                double tmpErpMinus = 0;
+                double tmpErrMinus = 0;
 
                 // An empty answer counts as unanswered and costs nothing. Any non-empty answer
                 // must equal StandardAnswer exactly to count as correct.
@@ -559,8 +559,8 @@ namespace DORTAVEL
                 // Example: with 2 points per correct answer and 1 point deducted per wrong one, 40
                 // correct and 5 wrong give 80 − 5 = 75. The result can be negative.
                 Double tmpOkScore = nOkItem * tmpDefinedScore;
-                tmpErpMinus = nNgItem * tmpErpMinusScore;
-                tmpScore = tmpOkScore - tmpErpMinus;
+                tmpErrMinus = nNgItem * tmpErrMinusScore;
+                tmpScore = tmpOkScore - tmpErrMinus;
             }
             catch (Exception ex) {
                 modSystem.myLog.WriteLog("x GetScore_Course : " + ex.Message);
@@ -746,7 +746,7 @@ namespace DORTAVEL
                 if (File.Exists(filePath)) {
                     File.Delete(filePath);
                 }
-                filePath = AppDomain.CurrentDomain.BaseDirectory + DATFileNameSKill;
+                filePath = AppDomain.CurrentDomain.BaseDirectory + DATFileNameSkill;
                 if (File.Exists(filePath)) {
                     File.Delete(filePath);
                 }

@@ -25,7 +25,7 @@ namespace DORTAVEL
 		private Label labSystemName;
 		private Label labBackground;
 		private TextBox txtSpecifiedSysName;
-		private TextBox txtSpecifiedBackgrond;
+		private TextBox txtSpecifiedBackground;
 		private ComboBox cmbDefaultLogo;
 		private Label labPort;
 		private TextBox txtServerName;
@@ -87,33 +87,33 @@ namespace DORTAVEL
 			this.MinimumSize = base.Size;
 			this.txtServerName.Text = this.ShowServerName(modSystem.myConfig.sServerURL);
 			this.txtPort.Text = modSystem.myConfig.sLocalPort;
-			string[] strArray = DortaVelCommon.Common.GetExamSetting("Initialize", "ItemClass", "TQC|ITE|DTL|CHM|RSG|TLT|IAFT|BBB|OPC").Split(new char[] { '|' });
+			string[] sItemClasses = DortaVelCommon.Common.GetExamSetting("Initialize", "ItemClass", "TQC|ITE|DTL|CHM|RSG|TLT|IAFT|BBB|OPC").Split(new char[] { '|' });
 			this.cmbDefaultLogo.Items.Clear();
-			foreach (string str in strArray)
+			foreach (string sItemClass in sItemClasses)
 			{
 				// Empty entries, such as those from a doubled or trailing '|', are skipped.
-				if ((str != null ? str : "") != "")
+				if ((sItemClass ?? "") != "")
 				{
-					this.cmbDefaultLogo.Items.Add(str.ToUpper());
+					this.cmbDefaultLogo.Items.Add(sItemClass.ToUpper());
 					// Logo names are matched case-insensitively and shown upper-cased. If nothing
 					// matches, no logo is selected.
-					if (modSystem.myConfig.sDefaultLogo.ToUpper() == str.ToUpper())
+					if (modSystem.myConfig.sDefaultLogo.ToUpper() == sItemClass.ToUpper())
 					{
 						this.cmbDefaultLogo.SelectedIndex = this.cmbDefaultLogo.Items.Count - 1;
 					}
 				}
 			}
-			this.txtSpecifiedBackgrond.Text = DortaVelCommon.Common.GetExamSetting("ExamClient", "SpecifiedBackgrondImage", "");
+			this.txtSpecifiedBackground.Text = DortaVelCommon.Common.GetExamSetting("ExamClient", "SpecifiedBackgrondImage", "");
 			this.txtSpecifiedSysName.Text = DortaVelCommon.Common.GetExamSetting("ExamClient", "SpecifiedSysNameImage", "");
-			string[] strArray2 = DortaVelCommon.Common.GetExamSetting("Initialize", "UILanguageList", "en-us|zh-tw").Split(new char[] { '|' });
+			string[] sLanguages = DortaVelCommon.Common.GetExamSetting("Initialize", "UILanguageList", "en-us|zh-tw").Split(new char[] { '|' });
 			this.cmbUILanguage.Items.Clear();
-			foreach (string str2 in strArray2)
+			foreach (string sLanguage in sLanguages)
 			{
-				if ((str2 != null ? str2 : "") != "")
+				if ((sLanguage ?? "") != "")
 				{
-					this.cmbUILanguage.Items.Add(str2);
+					this.cmbUILanguage.Items.Add(sLanguage);
 					// Language codes are matched exactly, including case.
-					if (modSystem.myConfig.sUILanguage == str2)
+					if (modSystem.myConfig.sUILanguage == sLanguage)
 					{
 						this.cmbUILanguage.SelectedIndex = this.cmbUILanguage.Items.Count - 1;
 					}
@@ -143,9 +143,8 @@ namespace DORTAVEL
 					base.DialogResult = DialogResult.OK;
 					base.Close();
 				}
-				catch (Exception exception1)
+				catch (Exception exception)
 				{
-					Exception exception = exception1;
 					modSystem.myConfig.sServerURL = sServerURL;
 					this.Cursor = Cursors.Default;
 					modSystem.myLog.WriteLog("frmConfig.btnOK_Click() : " + exception.Message);
@@ -161,10 +160,10 @@ namespace DORTAVEL
 			{
 				// Image paths are checked before any state changes. An empty path is allowed and
 				// means no custom image.
-				if ((this.txtSpecifiedBackgrond.Text != "") && !File.Exists(this.txtSpecifiedBackgrond.Text))
+				if ((this.txtSpecifiedBackground.Text != "") && !File.Exists(this.txtSpecifiedBackground.Text))
 				{
-					MessageBox.Show(string.Format(modSystem.myResource.GetString("FORM_SystemSettings", "MSG_FileNotExist"), this.txtSpecifiedBackgrond.Text), modSystem.myResource.GetString("APPLICATION", "AppName"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
-					this.txtSpecifiedBackgrond.Focus();
+					MessageBox.Show(string.Format(modSystem.myResource.GetString("FORM_SystemSettings", "MSG_FileNotExist"), this.txtSpecifiedBackground.Text), modSystem.myResource.GetString("APPLICATION", "AppName"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+					this.txtSpecifiedBackground.Focus();
 					return;
 				}
 				if ((this.txtSpecifiedSysName.Text != "") && !File.Exists(this.txtSpecifiedSysName.Text))
@@ -197,17 +196,16 @@ namespace DORTAVEL
 					base.DialogResult = DialogResult.OK;
 					base.Close();
 				}
-				catch (Exception exception3)
+				catch (Exception exception)
 				{
-					Exception exception2 = exception3;
 					modSystem.myConfig.sServerURL = sServerURL;
 					modSystem.myConfig.sLocalPort = sLocalPort;
 					modSystem.myConfig.sDefaultLogo = sDefaultLogo;
 					modSystem.myConfig.sUILanguage = sUILanguage;
 					modSystem.myConfig.mUploadMethod = mUploadMethod;
 					this.Cursor = Cursors.Default;
-					modSystem.myLog.WriteLog("frmConfig.btnOK_Click() : " + exception2.Message);
-					MessageBox.Show(exception2.Message, modSystem.myResource.GetString("APPLICATION", "AppName"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+					modSystem.myLog.WriteLog("frmConfig.btnOK_Click() : " + exception.Message);
+					MessageBox.Show(exception.Message, modSystem.myResource.GetString("APPLICATION", "AppName"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
 				}
 				finally
 				{
@@ -233,7 +231,7 @@ namespace DORTAVEL
 				builder.AppendLine("LocalPort = " + modSystem.myConfig.sLocalPort);
 				builder.AppendLine("UILanguage = " + modSystem.myConfig.sUILanguage);
 				builder.AppendLine("DefaultLogo = " + modSystem.myConfig.sDefaultLogo);
-				builder.AppendLine("SpecifiedBackgrondImage = " + this.txtSpecifiedBackgrond.Text);
+				builder.AppendLine("SpecifiedBackgrondImage = " + this.txtSpecifiedBackground.Text);
 				builder.AppendLine("SpecifiedSysNameImage = " + this.txtSpecifiedSysName.Text);
 			}
 			modSystem.myLog.WriteLog("frmConfig.SaveSettings() : " + builder.ToString());
@@ -242,56 +240,56 @@ namespace DORTAVEL
 			// edits it there, and the result is encrypted back over the original. Writing
 			// plaintext into the original would break the next read.
 			string path = AppDomain.CurrentDomain.BaseDirectory + @"DortaVel.ini";
-			string str2 = File.ReadAllText(path, Encoding.ASCII);
+			string sIniText = File.ReadAllText(path, Encoding.ASCII);
 			string tempFileName = Path.GetTempFileName();
-			File.WriteAllText(tempFileName, DortaVelCommon.Common.StringDecrypt(str2), Encoding.UTF8);
+			File.WriteAllText(tempFileName, DortaVelCommon.Common.StringDecrypt(sIniText), Encoding.UTF8);
 			DortaVelCommon.Common.SetExamSetting("WebAPI", "MainURL", modSystem.myConfig.sServerURL, tempFileName);
 			if (this._ProcessType != 1)
 			{
 				DortaVelCommon.Common.SetExamSetting("ExamClient", "LocalPort", modSystem.myConfig.sLocalPort, tempFileName);
 				DortaVelCommon.Common.SetExamSetting("Initialize", "UILanguage", modSystem.myConfig.sUILanguage, tempFileName);
 				DortaVelCommon.Common.SetExamSetting("ExamClient", "DefaultLogo", modSystem.myConfig.sDefaultLogo, tempFileName);
-				DortaVelCommon.Common.SetExamSetting("ExamClient", "SpecifiedBackgrondImage", this.txtSpecifiedBackgrond.Text, tempFileName);
+				DortaVelCommon.Common.SetExamSetting("ExamClient", "SpecifiedBackgrondImage", this.txtSpecifiedBackground.Text, tempFileName);
 				DortaVelCommon.Common.SetExamSetting("ExamClient", "SpecifiedSysNameImage", this.txtSpecifiedSysName.Text, tempFileName);
 				DortaVelCommon.Common.SetExamSetting("ExamClient", "UploadMethod", this.cmbUploadMethod.SelectedIndex.ToString(), tempFileName);
 			}
 			// The edited temp file is read back after all SetExamSetting calls, so the order
 			// matters: every setting must be written first.
-			str2 = File.ReadAllText(tempFileName, Encoding.UTF8);
+			sIniText = File.ReadAllText(tempFileName, Encoding.UTF8);
 			File.Delete(tempFileName);
-			File.WriteAllText(path, DortaVelCommon.Common.StringEncrypt(str2), Encoding.ASCII);
+			File.WriteAllText(path, DortaVelCommon.Common.StringEncrypt(sIniText), Encoding.ASCII);
 			if (this._ProcessType != 1)
 			{
-				string text = this.txtSpecifiedBackgrond.Text;
-				string str3 = AppDomain.CurrentDomain.BaseDirectory + @"BMP\UserDefined\";
+				string sImageFile = this.txtSpecifiedBackground.Text;
+				string sUserDefinedFolder = AppDomain.CurrentDomain.BaseDirectory + @"BMP\UserDefined\";
 				string targetPath = "";
-				if ((text != "") && File.Exists(text))
+				if ((sImageFile != "") && File.Exists(sImageFile))
 				{
-					targetPath = str3 + Path.GetFileName(text);
+					targetPath = sUserDefinedFolder + Path.GetFileName(sImageFile);
 					// No copy is made when the chosen file is already in BMP\UserDefined.
 					// Otherwise File.Copy would copy a file onto itself.
-					if (text != targetPath)
+					if (sImageFile != targetPath)
 					{
-						if (!Directory.Exists(str3))
+						if (!Directory.Exists(sUserDefinedFolder))
 						{
-							Directory.CreateDirectory(str3);
+							Directory.CreateDirectory(sUserDefinedFolder);
 						}
 						// The last argument overwrites an existing file of the same name. Two
 						// images that share a file name therefore end up as one file.
-						File.Copy(text, targetPath, true);
+						File.Copy(sImageFile, targetPath, true);
 					}
 				}
-				text = this.txtSpecifiedSysName.Text;
-				if ((text != "") && File.Exists(text))
+				sImageFile = this.txtSpecifiedSysName.Text;
+				if ((sImageFile != "") && File.Exists(sImageFile))
 				{
-					targetPath = str3 + Path.GetFileName(text);
-					if (text != targetPath)
+					targetPath = sUserDefinedFolder + Path.GetFileName(sImageFile);
+					if (sImageFile != targetPath)
 					{
-						if (!Directory.Exists(str3))
+						if (!Directory.Exists(sUserDefinedFolder))
 						{
-							Directory.CreateDirectory(str3);
+							Directory.CreateDirectory(sUserDefinedFolder);
 						}
-						File.Copy(text, targetPath, true);
+						File.Copy(sImageFile, targetPath, true);
 					}
 				}
 			}
@@ -370,7 +368,7 @@ namespace DORTAVEL
 			}
 			else
 			{
-				this.txtSpecifiedBackgrond.Text = fileName;
+				this.txtSpecifiedBackground.Text = fileName;
 			}
 		}
 
@@ -441,7 +439,7 @@ namespace DORTAVEL
 			this.cmbUILanguage = new ComboBox();
 			this.cmbDefaultLogo = new ComboBox();
 			this.btnSelectFile2 = new Button();
-			this.txtSpecifiedBackgrond = new TextBox();
+			this.txtSpecifiedBackground = new TextBox();
 			this.btnSelectFile1 = new Button();
 			this.txtSpecifiedSysName = new TextBox();
 			this.labPort = new Label();
@@ -500,7 +498,7 @@ namespace DORTAVEL
 			this.splitContainer2.Panel2.Controls.Add(this.cmbUILanguage);
 			this.splitContainer2.Panel2.Controls.Add(this.cmbDefaultLogo);
 			this.splitContainer2.Panel2.Controls.Add(this.btnSelectFile2);
-			this.splitContainer2.Panel2.Controls.Add(this.txtSpecifiedBackgrond);
+			this.splitContainer2.Panel2.Controls.Add(this.txtSpecifiedBackground);
 			this.splitContainer2.Panel2.Controls.Add(this.btnSelectFile1);
 			this.splitContainer2.Panel2.Controls.Add(this.txtSpecifiedSysName);
 			this.splitContainer2.Size = new Size(564, 190);
@@ -549,10 +547,10 @@ namespace DORTAVEL
 			this.btnSelectFile2.Text = "...";
 			this.btnSelectFile2.UseVisualStyleBackColor = true;
 			this.btnSelectFile2.Click += new EventHandler(this.btnSelectFile_Click);
-			this.txtSpecifiedBackgrond.Location = new Point(13, 84);
-			this.txtSpecifiedBackgrond.Name = "txtSpecifiedBackgrond";
-			this.txtSpecifiedBackgrond.Size = new Size(325, 27);
-			this.txtSpecifiedBackgrond.TabIndex = 8;
+			this.txtSpecifiedBackground.Location = new Point(13, 84);
+			this.txtSpecifiedBackground.Name = "txtSpecifiedBackground";
+			this.txtSpecifiedBackground.Size = new Size(325, 27);
+			this.txtSpecifiedBackground.TabIndex = 8;
 			this.btnSelectFile1.Font = new Font("新細明體", 9f, FontStyle.Regular, GraphicsUnit.Point, 136);
 			this.btnSelectFile1.Location = new Point(344, 88);
 			this.btnSelectFile1.Name = "btnSelectFile1";

@@ -483,7 +483,7 @@ namespace DORTAVEL
         {
         }
 
-        private void btnPrintScore_Paint(object sender, PaintEventArgs e)
+        private void btnViewScoreReport_Paint(object sender, PaintEventArgs e)
         {
         }
 
@@ -678,8 +678,8 @@ namespace DORTAVEL
 
             if (DortaVelCommon.Common.GetExamSetting(modSystem.mySubject.ItemClassNo, "ShowScoreSummary", "NO") == "YES")
             {
-                frmScoreSummary objfrmScoreList = new frmScoreSummary(_bHaveError);
-                objfrmScoreList.ShowDialog(this);
+                frmScoreSummary objfrmScoreSummary = new frmScoreSummary(_bHaveError);
+                objfrmScoreSummary.ShowDialog(this);
             }
             else
             {
@@ -752,7 +752,7 @@ namespace DORTAVEL
                 //Mode3:填空作答
                 if (modSystem.mySubject.bHaveFillBlankExam)
                 {
-                    await Task.Run(() => modSystem.examData.UploadDATFile(modSystem.examData.DATFileNameSKill, modSystem.myConfig.mUploadMethod));
+                    await Task.Run(() => modSystem.examData.UploadDATFile(modSystem.examData.DATFileNameSkill, modSystem.myConfig.mUploadMethod));
                     await Task.Run(() => modSystem.examData.UploadAPANS(modSystem.examData.ListCSFAPTest));
                     await Task.Run(() => modSystem.examData.UploadAPSCORE(modSystem.examData.ListCSFAPTest));
 
@@ -938,7 +938,7 @@ namespace DORTAVEL
             this.btnViewScoreReport.UseVisualStyleBackColor = false;
             this.btnViewScoreReport.Visible = false;
             this.btnViewScoreReport.Click += new System.EventHandler(this.btnViewScoreReport_Click);
-            this.btnViewScoreReport.Paint += new System.Windows.Forms.PaintEventHandler(this.btnPrintScore_Paint);
+            this.btnViewScoreReport.Paint += new System.Windows.Forms.PaintEventHandler(this.btnViewScoreReport_Paint);
             this.btnViewScoreReport.KeyDown += new System.Windows.Forms.KeyEventHandler(this.Control_KeyDown);
             // 
             // labWarning

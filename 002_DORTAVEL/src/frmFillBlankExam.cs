@@ -83,7 +83,7 @@ namespace DORTAVEL
         /// <summary>Saves the answers to the fill-in DAT file, where a repeat login reads them back.</summary>
         private void SaveAnswers()
         {
-            modSystem.examData.WriteDATData(modSystem.examData.ListCSFAPTest, modSystem.examData.DATFileNameSKill);
+            modSystem.examData.WriteDATData(modSystem.examData.ListCSFAPTest, modSystem.examData.DATFileNameSkill);
         }
 
         private void Finish()

@@ -18,13 +18,13 @@ namespace DORTAVEL
         public event ChangeBackgroundFile ChangeBackground;
         private bool SettingsbeUpdated=false;
         private bool CheckLogbeUploaded = false;
-        private bool bFirstConnting = true;
+        private bool bFirstConnecting = true;
         private bool bCloseSystem = false;
 
         public frmLogin()
         {
             InitializeComponent();
-            bFirstConnting = true;
+            bFirstConnecting = true;
 
             using (FileStream fs = File.OpenRead(modSystem.myConfig.sLOGOFile))
             {
@@ -477,9 +477,9 @@ namespace DORTAVEL
                         //檢查更新
                         string sClientName = Environment.MachineName + "_" + modSystem.myConfig.sLocalIP.Substring(modSystem.myConfig.sLocalIP.LastIndexOf(".") + 1);
 
-                        Task<bool> tIsNewLocalUpdata = Task.Run(() => { return modSystem.examFlow.HaveUpdateFile(modSystem.myConfig.sHaveUpdateFile, sClientName); });
+                        Task<bool> tIsNewLocalUpdate = Task.Run(() => { return modSystem.examFlow.HaveUpdateFile(modSystem.myConfig.sHaveUpdateFile, sClientName); });
 
-                        if (await tIsNewLocalUpdata)
+                        if (await tIsNewLocalUpdate)
                         {
                             if (MessageBox.Show(oSource.GetString("FORM_Login", "MSG_IfUpdate"), oSource.GetString("General", "MSG_Title"), MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)
                             {
@@ -547,11 +547,11 @@ namespace DORTAVEL
                             // Firewall profiles and PATH are logged only on the first failed
                             // upload, to avoid filling the log on every 3-second retry. Any error
                             // while gathering them is ignored.
-                            if (bFirstConnting)
+                            if (bFirstConnecting)
                             {               
                                 modSystem.myLog.WriteLog("***[firewall allprofiles]***:" + Environment.NewLine + modSystem.CmdReturn(@"C:\Windows\System32\netsh.exe advfirewall show allprofiles")
                                                   + Environment.NewLine + "***[Path of Environment]***:" + Environment.NewLine + Environment.GetEnvironmentVariable("Path") + Environment.NewLine);
-                                bFirstConnting = false;
+                                bFirstConnecting = false;
                             }
                         }
                         catch 

@@ -38,9 +38,8 @@ namespace DORTAVEL
             }
             #endregion
 
-            // Despite its name, this flag turns true as soon as any step fails, and frmEnd
-            // receives it that way. It starts false and is never reset.
-            bool bAllSuccess = false;
+            // Turns true as soon as any step fails. It starts false and is never reset.
+            bool bHaveError = false;
 
             #region 學科測驗評分
             if (modSystem.mySubject.bHaveCourseExam == true )
@@ -60,7 +59,7 @@ namespace DORTAVEL
                 }
                 catch (Exception ex)
                 {
-                    bAllSuccess = true;
+                    bHaveError = true;
                     modSystem.myLog.WriteLog("Error in processing the score of Course Exam : " + ex.Message);
                 }
                 
@@ -83,12 +82,12 @@ namespace DORTAVEL
                         frmProgress progress = new frmProgress(0, false);
                         dialogResult = progress.ShowDialog(this);
                         // Any result other than OK from the upload progress counts as a failure.
-                        if (dialogResult != DialogResult.OK) bAllSuccess = true;
+                        if (dialogResult != DialogResult.OK) bHaveError = true;
                         progress.Dispose();
                     }
                     catch (Exception ex)
                     {
-                        bAllSuccess = true;
+                        bHaveError = true;
                         modSystem.myLog.WriteLog("Error in UploadANSFiles() of Skill Exam : " + ex.Message);
                     }
                 }
@@ -110,7 +109,7 @@ namespace DORTAVEL
                     }
                     catch (Exception ex)
                     {
-                        bAllSuccess = true;
+                        bHaveError = true;
                         modSystem.myLog.WriteLog("Error in processing the score of Skill Exam : " + ex.Message);
                     }
                 }
@@ -134,18 +133,18 @@ namespace DORTAVEL
                     {
                         frmProgress frmScoreProgressBar = new frmProgress(0, false);
                         dialogResult = frmScoreProgressBar.ShowDialog(this);
-                        if (dialogResult != DialogResult.OK) bAllSuccess = true;
+                        if (dialogResult != DialogResult.OK) bHaveError = true;
                         frmScoreProgressBar.Dispose();
                     }
 
-                    modSystem.examData.UploadDATFile(modSystem.examData.DATFileNameSKill, modSystem.myConfig.mUploadMethod);
+                    modSystem.examData.UploadDATFile(modSystem.examData.DATFileNameSkill, modSystem.myConfig.mUploadMethod);
 
                     modSystem.examData.UploadAPANS(modSystem.examData.ListCSFAPTest);
                     modSystem.examData.UploadAPSCORE(modSystem.examData.ListCSFAPTest);
                 }
                 catch (Exception ex)
                 {
-                    bAllSuccess = true;
+                    bHaveError = true;
                     modSystem.myLog.WriteLog("Error in processing the score of Fill-Blank Exam : " + ex.Message);
                 }
                 #endregion
@@ -153,7 +152,7 @@ namespace DORTAVEL
             #endregion
 
             #region 測驗結束
-            frmEnd frmEnd = new frmEnd(bAllSuccess);
+            frmEnd frmEnd = new frmEnd(bHaveError);
 
             frmEnd.ShowDialog(this);
             #endregion
@@ -229,7 +228,7 @@ namespace DORTAVEL
             // Old score files are removed first, so that AutoScore is not mixed with results from
             // an earlier run.
             modSystem.examFlow.DeleteScoreFiles(modSystem.mySubject.ScoreFile);
-            modSystem.mySubject.AutoScore(modSystem.examinee, modSystem.STDANSFile);
+            modSystem.mySubject.AutoScore(modSystem.examinee, modSystem.STDANSFolder);
 
             //UnlockFolder , in Case of Saver callcel the screen saver...
             modSystem.myLog.WriteLog("UnlockFolder(" + modSystem.examinee.FileRouteAdd + ") after scoring.");

@@ -203,7 +203,7 @@ namespace DORTAVEL {
                             fileList = new List<String>();
                         fileList.Add(dirPath);
                     }
-                    dirPath = AppDomain.CurrentDomain.BaseDirectory + modSystem.examData.DATFileNameSKill;
+                    dirPath = AppDomain.CurrentDomain.BaseDirectory + modSystem.examData.DATFileNameSkill;
                     if (File.Exists(dirPath)) {
                         if (fileList == null)
                             fileList = new List<String>();
@@ -265,8 +265,8 @@ namespace DORTAVEL {
 
                 #region "有填充考科才下載填充DB題庫"
                 if (modSystem.mySubject.bHaveFillBlankExam) {
-                    string sDATPath = oExaminee.EXAMNO + "\\" + oExaminee.ID + "_" + modSystem.examData.DATFileNameSKill;
-                    modSystem.examFlow.DownloadDATFile(modSystem.myConfig.sGetSCRDATFile, sDATPath, modSystem.examData.DATFileNameSKill);
+                    string sDATPath = oExaminee.EXAMNO + "\\" + oExaminee.ID + "_" + modSystem.examData.DATFileNameSkill;
+                    modSystem.examFlow.DownloadDATFile(modSystem.myConfig.sGetSCRDATFile, sDATPath, modSystem.examData.DATFileNameSkill);
                     modSystem.myLog.WriteLog("frmNotice:Start to download fill-blank exam data");
                     //將其簡單答案檔叫回來
                     List<DortaVelCommon.Model.CSFAP> listCSFAP = modSystem.examFlow.GetCSFAPData(modSystem.myConfig.sGetCSFAP, GetExamDataFilter);
@@ -276,7 +276,7 @@ namespace DORTAVEL {
                     if ((oExaminee.LoginTime ?? "") != "") {
                         listAPANS = modSystem.examFlow.GetSCRAPANSData(modSystem.myConfig.sGetSCRAPANS, GetExamDataFilter);
                     }
-                    List<CSFAPTest> listCSFAPTest = modSystem.examData.GetAPDATData(modSystem.examinee.EXAMPLCNO, modSystem.examinee.EXAMNO, modSystem.examinee.ID, modSystem.examData.DATFileNameSKill);
+                    List<CSFAPTest> listCSFAPTest = modSystem.examData.GetAPDATData(modSystem.examinee.EXAMPLCNO, modSystem.examinee.EXAMNO, modSystem.examinee.ID, modSystem.examData.DATFileNameSkill);
                     modSystem.examData.ListCSFAPTest = modSystem.examData.GetCSFAPTest(listCSFAP, listAPANS, listCSFAPTest);
                 }
                 #endregion
@@ -357,19 +357,19 @@ namespace DORTAVEL {
                 //技能考科，要自動評分
                 if (modSystem.mySubject.bHaveSkillExam && oExaminee.SkillAutoScore) {
                     //TEMP路徑不存在就建立
-                    string sTempPaht = AppDomain.CurrentDomain.BaseDirectory + "TEMP\\";
-                    if (!Directory.Exists(sTempPaht))
-                        Directory.CreateDirectory(sTempPaht);
+                    string sTempPath = AppDomain.CurrentDomain.BaseDirectory + "TEMP\\";
+                    if (!Directory.Exists(sTempPath))
+                        Directory.CreateDirectory(sTempPath);
                     //下載ANS.mdb到TEMP目錄
-                    modSystem.SkillANSDB = sTempPaht + "ANS.MDB";
+                    modSystem.SkillANSDB = sTempPath + "ANS.MDB";
                     //技能考科，下載考科答案庫檔
                     modSystem.myLog.WriteLog("frmNotice:Start to download empty ANS.MDB to " + modSystem.SkillANSDB);
                     modSystem.examFlow.DownloadEmptyANSDB(modSystem.myConfig.sGetEmptyANSDB, oExaminee.DIRADD, modSystem.SkillANSDB);
                     //下載ANS檔到ANS目錄
                     try {
-                        modSystem.STDANSFile = AppDomain.CurrentDomain.BaseDirectory + "ANS\\";
-                        modSystem.myLog.WriteLog("frmNotice:Start to download ANS files to " + modSystem.STDANSFile);
-                        modSystem.examFlow.DownloadANSFile(modSystem.myConfig.sGetANSZipFile, oExaminee.DIRADD, modSystem.STDANSFile);
+                        modSystem.STDANSFolder = AppDomain.CurrentDomain.BaseDirectory + "ANS\\";
+                        modSystem.myLog.WriteLog("frmNotice:Start to download ANS files to " + modSystem.STDANSFolder);
+                        modSystem.examFlow.DownloadANSFile(modSystem.myConfig.sGetANSZipFile, oExaminee.DIRADD, modSystem.STDANSFolder);
                     }
                     catch (Exception ex) {
                         modSystem.myLog.WriteLog("frmNotice:Fail to download ANS files to " + ex.Message);

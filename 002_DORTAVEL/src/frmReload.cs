@@ -240,7 +240,7 @@ namespace DORTAVEL
         private async void btnOK_Click(object sender, EventArgs e)
         {
             // Holds the numerals of the reloaded questions; the finish message shows them.
-            var sError = "";
+            var sQuestions = "";
             var result = DialogResult.OK;
             // All inputs are disabled while DoReload runs, so the check box selection and the
             // buttons cannot change during the download.
@@ -254,12 +254,12 @@ namespace DORTAVEL
             try
             {
                 // Runs the download and copy off the UI thread so the window keeps repainting.
-                sError = await Task.Run(() =>
+                sQuestions = await Task.Run(() =>
                 {
                     return DoReload();
                 });
                 this.Cursor = Cursors.Default;
-                MessageBox.Show(string.Format(modSystem.myResource.GetString("FORM_Reload", "MSG_FinishDownload"), sError), modSystem.myResource.GetString("APPLICATION", "AppName"), MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                MessageBox.Show(string.Format(modSystem.myResource.GetString("FORM_Reload", "MSG_FinishDownload"), sQuestions), modSystem.myResource.GetString("APPLICATION", "AppName"), MessageBoxButtons.OK, MessageBoxIcon.Warning);
             }
             catch (Exception ex)
             {

@@ -465,7 +465,7 @@ namespace DORTAVEL
         {
             double dCourseScore = 0.00;
             double dSkillScore = 0.00;
-            double dFillBlanScore = 0.00;
+            double dFillBlankScore = 0.00;
 
             if (modSystem.mySubject.bHaveCourseExam)
             {
@@ -526,11 +526,11 @@ namespace DORTAVEL
                 Add2GridView_FillBlank(dgvFillBlank, ShowSTDAns, ShowScore);
                 panelFillBlank.Visible = true;
 
-                dFillBlanScore = modSystem.examData.GetScore_Skill3(modSystem.examinee);
+                dFillBlankScore = modSystem.examData.GetScore_Skill3(modSystem.examinee);
                 // If both a skill part and a practical part exist, this overwrites the skill
                 // subtotal label. Only the practical score is then shown, though both are passed
                 // to GetFinalScore.
-                labSkillSum.Text = string.Format(modSystem.myResource.GetString("FORM_ScoreList", "LAB_SkillSum"), modSystem.myConfig.sSkillString, "") + dFillBlanScore;
+                labSkillSum.Text = string.Format(modSystem.myResource.GetString("FORM_ScoreList", "LAB_SkillSum"), modSystem.myConfig.sSkillString, "") + dFillBlankScore;
             }
 
 
@@ -542,7 +542,7 @@ namespace DORTAVEL
                 bScoreByRounding = true;
             }
 
-            string sFinalScore = modSystem.examData.GetFinalScore(modSystem.examinee.MODEL, dCourseScore, dSkillScore, dFillBlanScore, bScoreByRounding)[0];
+            string sFinalScore = modSystem.examData.GetFinalScore(modSystem.examinee.MODEL, dCourseScore, dSkillScore, dFillBlankScore, bScoreByRounding)[0];
             labScoreSum.Text = modSystem.myResource.GetString("FORM_ScoreList", "LAB_ScoreSum") + sFinalScore;
             panelScoreSum.Visible = true;
         }

@@ -61,7 +61,7 @@ namespace DORTAVEL
             tslExamInfo.Text = objExaminee.SUBNAME;
             tslUserInfo.Text = objExaminee.ID + " / " + objExaminee.NAME;
             tslExamTime.Text = string.Format("{0}:{1} / {2}:00", (mLeftSec / 60).ToString("00"), (mLeftSec % 60).ToString("00"), mTotalMin);
-            this.UpadteFormText(this);
+            this.UpdateFormText(this);
 
             int tWidth;
             if (modSystem.mySubject.bShowBrowser)
@@ -156,8 +156,8 @@ namespace DORTAVEL
             // The notice is modal. The end status is sent only after the candidate dismisses it.
             if (mLeftSec <= 0)
             {
-                frmSkillExamNotice f16 = new frmSkillExamNotice();
-                f16.ShowDialog(this);
+                frmSkillExamNotice objNotice = new frmSkillExamNotice();
+                objNotice.ShowDialog(this);
             }
             // The report runs off the UI thread, and its completion handler closes the form. The
             // form must therefore not be closed directly here.
@@ -169,7 +169,7 @@ namespace DORTAVEL
             }
         }
 
-        private void UpadteFormText(Object Ctrl)
+        private void UpdateFormText(Object Ctrl)
         {
             ((frmSkillExam)Ctrl).Text = string.Format(oSource.GetString("FORM_SkillExam", "FRM_TEXT"), modSystem.myConfig.sSkillString) + tslExamTime.Text;
         }
@@ -217,7 +217,7 @@ namespace DORTAVEL
                             tslUserInfo.Text = objExaminee.ID +" / "+ objExaminee.NAME;
                             tslExamTime.Text = string.Format("00:00 / {0}:00", mTotalMin);
                         });
-                        this.BeginInvoke(new UpdateControl(UpadteFormText), new object[] { this });
+                        this.BeginInvoke(new UpdateControl(UpdateFormText), new object[] { this });
                         // FinishExam is queued after the title update, so the title shows 00:00
                         // before the toolbar is disabled and the end is reported.
                         this.BeginInvoke(new UpdateControl(FinishExam), new object[] { toolStrip1 });
@@ -231,7 +231,7 @@ namespace DORTAVEL
                             tslUserInfo.Text = objExaminee.ID + " / " + objExaminee.NAME;
                             tslExamTime.Text = sExamTime;
                         });
-                        this.BeginInvoke(new UpdateControl(UpadteFormText), new object[] { this });
+                        this.BeginInvoke(new UpdateControl(UpdateFormText), new object[] { this });
                     }
                 }
                 catch (Exception e)

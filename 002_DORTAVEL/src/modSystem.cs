@@ -22,7 +22,7 @@ namespace DORTAVEL
         /// <summary>The login's result when it was Constant.LoginResult.ExamNoReset.</summary>
         public static int mLoginResult;
         /// <summary>The folder of the standard answers (&lt;base&gt;ANS\).</summary>
-        public static string STDANSFile = "";
+        public static string STDANSFolder = "";
         /// <summary>The skill answer database (&lt;base&gt;TEMP\ANS.MDB).</summary>
         public static string SkillANSDB = "";
 

@@ -202,7 +202,7 @@ namespace CsTests
             var config = new frmConfig((int)myEnumerator.ConfigFormStartPage.Normal);
             config.Show();
             Field<TextBox>(config, "txtPort").Text = "18083";
-            Field<TextBox>(config, "txtSpecifiedBackgrond").Text = image;
+            Field<TextBox>(config, "txtSpecifiedBackground").Text = image;
             Handler(config, "btnOK_Click");
 
             string ini = Path.GetTempFileName();

@@ -34,7 +34,7 @@ namespace CsTests
             Assert.Equal(new[] { "WDA01", "WDA02", "WDA03", "WDA04", "WDA05" }, Directory.GetDirectories(modSystem.examinee.FileRouteAdd).Select(Path.GetFileName).OrderBy(n => n));
             Assert.StartsWith("%PDF", File.ReadAllText(modSystem.examData.ExamPaperFile));
             Assert.True(File.Exists(modSystem.SkillANSDB.Replace('\\', '/')));
-            Assert.True(File.Exists(modSystem.STDANSFile + "WDA01/WDA01.txt"));
+            Assert.True(File.Exists(modSystem.STDANSFolder + "WDA01/WDA01.txt"));
             Assert.Equal(5, modSystem.examData.ListCSFSELTest.Count);
             Assert.Equal("WDA01|WDA02|WDA03|WDA04|WDA05", modSystem.mySubject.sScoreOnlineTBList);
             Assert.Equal("TQC", modSystem.mySubject.ItemClassNo);

@@ -71,7 +71,7 @@ namespace CsTests
                 Assert.True(PumpUntil(() => exam.IsDisposed || !exam.Visible));
             }
             Assert.Equal(DialogResult.OK, exam.DialogResult);
-            Assert.True(File.Exists(App + modSystem.examData.DATFileNameSKill));
+            Assert.True(File.Exists(App + modSystem.examData.DATFileNameSkill));
             CallPrivate(new frmMainFlow(), "DoFillBlankScoring");
             // 3.135 is within 0.01 of 3.14; "excel" is wrong and costs a quarter of 20.
             Assert.Equal(new double[] { 20, -5 }, modSystem.examData.ListCSFAPTest.Select(t => t.FinalScore));
@@ -90,7 +90,7 @@ namespace CsTests
         {
             Sit("ExamClient/UploadMethod=1");
             string answers = modSystem.examinee.FileRouteAdd + "/";
-            File.Copy(modSystem.STDANSFile + "WDA01/WDA01.txt", answers + "WDA01/WDA01.txt", true);
+            File.Copy(modSystem.STDANSFolder + "WDA01/WDA01.txt", answers + "WDA01/WDA01.txt", true);
             File.Delete(App + "T3OASCORE.LOG");
             CallPrivate(new frmMainFlow(), "DoSkillScoring");
             Assert.Equal(new[] { "1", "20", "2", "0", "3", "0", "4", "0", "5", "0" }, modSystem.examData.Skillscores.Cast<string>());

@@ -258,8 +258,8 @@ namespace DORTAVEL.Service
             // unset.
             double rtnScore = 0;
             double dCoursePoints = 0;
-            double mCourseSpillage1 = 0;
-            double mCourseSpillage2 = 0;
+            double mCourseRightPoints = 0;
+            double mCourseWrongPoints = 0;
 
             // The QR text is ID_EXAMNO_EXAMPLCNO followed by every answer in list order, with
             // blanks as empty segments. Example: "A1_02_03_B__D" for answers B, blank, D.
@@ -271,8 +271,8 @@ namespace DORTAVEL.Service
                 string[] splitCourseDis = examinee.COURSEDIS.Split(new char[] { ',' });
 
                 dCoursePoints = Convert.ToDouble(splitCourseDis[0]);
-                mCourseSpillage1 = Convert.ToDouble(splitCourseDis[1]);
-                mCourseSpillage2 = Convert.ToDouble(splitCourseDis[2]);
+                mCourseRightPoints = Convert.ToDouble(splitCourseDis[1]);
+                mCourseWrongPoints = Convert.ToDouble(splitCourseDis[2]);
 
                 int iCourseGot = 0;
                 int iCourseLost = 0;
@@ -306,12 +306,12 @@ namespace DORTAVEL.Service
                 // Right answers add, wrong ones subtract, and blanks count nothing. With
                 // "100,1.25,0.5", 60 right and 10 wrong give 75 − 5 = 70. Full marks is only
                 // displayed and never caps the score.
-                dCourseGotScore = iCourseGot * mCourseSpillage1;
-                dCourseLostScore = iCourseLost * mCourseSpillage2;
+                dCourseGotScore = iCourseGot * mCourseRightPoints;
+                dCourseLostScore = iCourseLost * mCourseWrongPoints;
 
                 rtnScore = dCourseGotScore - dCourseLostScore;
 
-                score.CourseTitle = string.Format(modSystem.myResource.GetString("ScoreReport", "DEF_CourseTitle"), examinee.COURSENUM.ToString(), mCourseSpillage1.ToString(), mCourseSpillage2.ToString(), dCoursePoints.ToString());
+                score.CourseTitle = string.Format(modSystem.myResource.GetString("ScoreReport", "DEF_CourseTitle"), examinee.COURSENUM.ToString(), mCourseRightPoints.ToString(), mCourseWrongPoints.ToString(), dCoursePoints.ToString());
                 score.CourseGotNum = iCourseGot.ToString();
                 score.CourseLostNum = iCourseLost.ToString();
                 score.CourseNoneNum = iCourseNone.ToString();
@@ -338,7 +338,7 @@ namespace DORTAVEL.Service
             // item points). Skillscores row k−1, column 1, holds the points earned on skill k.
             double rtnScore = 0;
 
-            double mSkillNo = 0;
+            double mSkillPoints = 0;
 
             try
             {
@@ -346,10 +346,10 @@ namespace DORTAVEL.Service
                 //循序為 滿分 答對 答錯;
                 string[] splitSkillDis = examinee.SKILLDIS.Split(new char[] { ',' });
 
-                mSkillNo = Convert.ToSingle(splitSkillDis[0]);
+                mSkillPoints = Convert.ToSingle(splitSkillDis[0]);
 
-                score.SkillTitle = string.Format(modSystem.myResource.GetString("ScoreReport", "DEF_SkillTitle"), examinee.SKILLNUM.ToString(), mSkillNo.ToString());
-                score.SkillScore = mSkillNo.ToString();
+                score.SkillTitle = string.Format(modSystem.myResource.GetString("ScoreReport", "DEF_SkillTitle"), examinee.SKILLNUM.ToString(), mSkillPoints.ToString());
+                score.SkillScore = mSkillPoints.ToString();
 
                 //兩兩分開，第一個為題目編號(不需要先忽略)，第二個為得分
 
@@ -652,7 +652,7 @@ namespace DORTAVEL.Service
         {
             // Fill-in part, summed from each item's FinalScore.
             double rtnScore = 0;
-            double mSkillNo = 0;
+            double mSkillPoints = 0;
             double mFillBlankGotScore = 0;
             double mFillBlankLostScore = 0;
 
@@ -660,7 +660,7 @@ namespace DORTAVEL.Service
             {
                 //循序為 滿分 答對 答錯;
                 string[] splitSkillDis = examinee.SKILLDIS.Split(new char[] { ',' });
-                mSkillNo = Convert.ToSingle(splitSkillDis[0]);
+                mSkillPoints = Convert.ToSingle(splitSkillDis[0]);
 
                 int iFillBlankGot = 0;
                 int iFillBlankLost = 0;
@@ -695,7 +695,7 @@ namespace DORTAVEL.Service
                 iFillBlankSum = iFillBlankGot + iFillBlankLost + iFillBlankNone;
 
                 // Reuses the skill title text with SKILLNUM and the first SKILLDIS field.
-                score.FillBlankTitle = string.Format(modSystem.myResource.GetString("ScoreReport", "DEF_SkillTitle"), examinee.SKILLNUM.ToString(), mSkillNo.ToString());
+                score.FillBlankTitle = string.Format(modSystem.myResource.GetString("ScoreReport", "DEF_SkillTitle"), examinee.SKILLNUM.ToString(), mSkillPoints.ToString());
                 score.FillBlankGotNum = iFillBlankGot.ToString();
                 score.FillBlankGotScore = mFillBlankGotScore.ToString();
                 score.FillBlankLostNum = iFillBlankLost.ToString();
