@@ -90,9 +90,7 @@ namespace DORTAVEL
                     if (ListDatANS != null) {
                         var read = ListDatANS.Where(x => x.ApNo == tmpAPNo).FirstOrDefault();
                         if (read != null) {
-                            var whereDat = ListDatANS.Where(x => x.ApNo == tmpAPNo).FirstOrDefault();
-
-                            tempCSFAPTest.ExamineeAnswer = whereDat.ExamineeAnswer;
+                            tempCSFAPTest.ExamineeAnswer = read.ExamineeAnswer;
                         }
                     }
 
@@ -160,9 +158,8 @@ namespace DORTAVEL
                     if (ListDatANS != null) {
                         var read = ListDatANS.Where(x => x.SELNO == tmpSELNo).FirstOrDefault();
                         if (read != null) {
-                            var whereDat = ListDatANS.Where(x => x.SELNO == tmpSELNo).FirstOrDefault();
-                            tempCSFSELTest.ExamineeAnswer = whereDat.ExamineeAnswer;
-                            tempCSFSELTest.bMark = whereDat.bMark;
+                            tempCSFSELTest.ExamineeAnswer = read.ExamineeAnswer;
+                            tempCSFSELTest.bMark = read.bMark;
                         }
                     }
 
@@ -209,7 +206,7 @@ namespace DORTAVEL
                 // A false result from the server call becomes an exception. It is rethrown with
                 // the method name prefixed, so the caller must handle it.
                 if (!modSystem.examFlow.UploadAPANS(modSystem.myConfig.sUploadAPANS, vFilter))
-                    throw new Exception("UploadAPANS return false."); ;
+                    throw new Exception("UploadAPANS return false.");
             }
             catch (Exception e) {
                 throw new Exception("UploadAPANS() : " + e.Message);
@@ -251,7 +248,7 @@ namespace DORTAVEL
                 // A false result becomes an exception, rethrown with the method name prefixed, so
                 // the caller must handle it.
                 if (!modSystem.examFlow.UploadSELANS(modSystem.myConfig.sUploadSELANS, vFilter))
-                    throw new Exception("UploadSELANS return false."); ;
+                    throw new Exception("UploadSELANS return false.");
             }
             catch (Exception e) {
                 throw new Exception("UploadSELANS() : " + e.Message);
@@ -323,7 +320,7 @@ namespace DORTAVEL
                     t.answer = ti.StandardAnswer;
                     t.ans = ti.ExamineeAnswer;
                     t.score = ti.FinalScore;
-                    t.updatedt = DateTime.Now.ToString("yyyy/MM/dd HH:mm:ss"); ;
+                    t.updatedt = DateTime.Now.ToString("yyyy/MM/dd HH:mm:ss");
                     t.updateid = "";
                     t.errflag = "0";
                     iList.Add(t);
@@ -669,7 +666,7 @@ namespace DORTAVEL
 
                 if (tmpTotalScore == 0) {
                     sFRet[0] = "0";
-                    sFRet[1] = modSystem.myResource.GetString("ScoreReport", "DEF_Failed"); ;
+                    sFRet[1] = modSystem.myResource.GetString("ScoreReport", "DEF_Failed");
                 }
                 else {
                     if (bScoreByRounding) {// 取整數
@@ -684,10 +681,10 @@ namespace DORTAVEL
                     // rounded. For example, 69.5 prints as "70" with rounding on but is still
                     // reported as failed.
                     if (tmpTotalScore >= 70) {
-                        sFRet[1] = modSystem.myResource.GetString("ScoreReport", "DEF_Passed"); ;
+                        sFRet[1] = modSystem.myResource.GetString("ScoreReport", "DEF_Passed");
                     }
                     else {
-                        sFRet[1] = modSystem.myResource.GetString("ScoreReport", "DEF_Failed"); ;
+                        sFRet[1] = modSystem.myResource.GetString("ScoreReport", "DEF_Failed");
                     }
                 }
             }
@@ -734,7 +731,7 @@ namespace DORTAVEL
             }
             catch (Exception e) {
                 // Failures are logged and passed on, so the caller can try again.
-                modSystem.myLog.WriteLog("Fail to UploadDATFile：" + e.Message);
+                modSystem.myLog.WriteLog("Fail to UploadOAANSFile：" + e.Message);
                 throw;
             }
         }

@@ -256,9 +256,9 @@ namespace DORTAVEL
                 sFile = GB + @"UserDefined\" + Path.GetFileName(sFile);
                 if (File.Exists(sFile)) { sLOGOFile = sFile; }
             }
-            // For any TestVersion other than 1, the built-in single-name image is used in place of
+            // Outside the network version, the built-in single-name image is used in place of
             // the per-logo SystemName.jpg.
-            if (mTestVersion != 1 && sLOGOFile == "")
+            if (mTestVersion != (int)DortaVelCommon.myEnumerator.TestVersion.Network && sLOGOFile == "")
             {
                 // Any language other than "zh-tw" gets the English image.
                 if (sUILanguage != "zh-tw")

@@ -8,13 +8,13 @@ using System.Windows.Forms;
 namespace DORTAVEL
 {
 	/// <summary>
-	/// Settings dialog. When _ProcessType is 1, only the server address is edited and saved; the
+	/// Settings dialog. When _ProcessType is ManagerIP, only the server address is edited and saved; the
 	/// port, language, logo, image and upload fields are hidden and left out of the file.
 	/// </summary>
 	public class frmConfig : baseForm
 	{
 		/// <summary>
-		/// A value of 1 selects the reduced, server-address-only mode; every other value shows and
+		/// ManagerIP selects the reduced, server-address-only mode; every other value shows and
 		/// saves all fields.
 		/// </summary>
 		private int _ProcessType;
@@ -72,14 +72,14 @@ namespace DORTAVEL
 		private void frmConfig_Load(object sender, EventArgs e)
 		{
 			// In reduced mode the buttons move up to the port row, and the form shrinks to fit
-			// them plus a fixed 0x44-pixel margin.
-			if (this._ProcessType == 1)
+			// them plus a fixed 68-pixel margin.
+			if (this._ProcessType == (int)DortaVelCommon.myEnumerator.ConfigFormStartPage.ManagerIP)
 			{
 				this.labPort.Visible = false;
 				this.txtPort.Visible = false;
 				this.groupBox1.Visible = false;
 				this.panel2.Top = this.txtPort.Top;
-				this.Height = this.panel2.Top + this.panel2.Height + 0x44;
+				this.Height = this.panel2.Top + this.panel2.Height + 68;
 			}
 			// Min and max sizes are fixed to the size just computed, so the dialog cannot be
 			// resized.
@@ -128,7 +128,7 @@ namespace DORTAVEL
 		{
 			// Reduced mode saves only the server address, so only that value is backed up and
 			// rolled back.
-			if (this._ProcessType == 1)
+			if (this._ProcessType == (int)DortaVelCommon.myEnumerator.ConfigFormStartPage.ManagerIP)
 			{
 				this.Cursor = Cursors.WaitCursor;
 				this.splitContainer1.Enabled = false;
@@ -226,7 +226,7 @@ namespace DORTAVEL
 		{
 			StringBuilder builder = new StringBuilder();
 			builder.AppendLine("MainURL = " + modSystem.myConfig.sServerURL);
-			if (this._ProcessType != 1)
+			if (this._ProcessType != (int)DortaVelCommon.myEnumerator.ConfigFormStartPage.ManagerIP)
 			{
 				builder.AppendLine("LocalPort = " + modSystem.myConfig.sLocalPort);
 				builder.AppendLine("UILanguage = " + modSystem.myConfig.sUILanguage);
@@ -244,7 +244,7 @@ namespace DORTAVEL
 			string tempFileName = Path.GetTempFileName();
 			File.WriteAllText(tempFileName, DortaVelCommon.Common.StringDecrypt(sIniText), Encoding.UTF8);
 			DortaVelCommon.Common.SetExamSetting("WebAPI", "MainURL", modSystem.myConfig.sServerURL, tempFileName);
-			if (this._ProcessType != 1)
+			if (this._ProcessType != (int)DortaVelCommon.myEnumerator.ConfigFormStartPage.ManagerIP)
 			{
 				DortaVelCommon.Common.SetExamSetting("ExamClient", "LocalPort", modSystem.myConfig.sLocalPort, tempFileName);
 				DortaVelCommon.Common.SetExamSetting("Initialize", "UILanguage", modSystem.myConfig.sUILanguage, tempFileName);
@@ -258,7 +258,7 @@ namespace DORTAVEL
 			sIniText = File.ReadAllText(tempFileName, Encoding.UTF8);
 			File.Delete(tempFileName);
 			File.WriteAllText(path, DortaVelCommon.Common.StringEncrypt(sIniText), Encoding.ASCII);
-			if (this._ProcessType != 1)
+			if (this._ProcessType != (int)DortaVelCommon.myEnumerator.ConfigFormStartPage.ManagerIP)
 			{
 				string sImageFile = this.txtSpecifiedBackground.Text;
 				string sUserDefinedFolder = AppDomain.CurrentDomain.BaseDirectory + @"BMP\UserDefined\";

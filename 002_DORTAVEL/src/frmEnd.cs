@@ -65,7 +65,7 @@ namespace DORTAVEL
         /// </summary>
         private string GetENDTIME()
         {
-            if (modSystem.myConfig.mTestVersion == 2)
+            if (modSystem.myConfig.mTestVersion == (int)DortaVelCommon.myEnumerator.TestVersion.Single)
                 return "";
 
             string sEndTime;
@@ -158,9 +158,9 @@ namespace DORTAVEL
             labMessage.Text = "";
             labWarning.Text = "";
 
-            // The total score is shown only outside mode 2. It also requires ViewScoreOnEndUI to
+            // The total score is shown only outside the single version. It also requires ViewScoreOnEndUI to
             // be set, and for a model starting with "2" the skill part must be auto-scored.
-            if (modSystem.myConfig.mTestVersion == 2)
+            if (modSystem.myConfig.mTestVersion == (int)DortaVelCommon.myEnumerator.TestVersion.Single)
                 labMessage.Text = modSystem.myResource.GetString("FORM_END", "MSG_FinishExam_Single");
             else if (modSystem.examinee.MODEL.StartsWith("2") && !modSystem.examinee.SkillAutoScore
                      || DortaVelCommon.Common.GetExamSetting(modSystem.mySubject.ItemClassNo, "ViewScoreOnEndUI", "NO") == "NO"
@@ -229,9 +229,9 @@ namespace DORTAVEL
         {
             modSystem.myLog.WriteLog("frmEnd()");
             // 初始設定
-            if (modSystem.myConfig.mTestVersion == 2)
+            if (modSystem.myConfig.mTestVersion == (int)DortaVelCommon.myEnumerator.TestVersion.Single)
             {
-                // In mode 2 the window is a normal sizable tool window with a close box. Otherwise
+                // In the single version the window is a normal sizable tool window with a close box. Otherwise
                 // it fills the screen.
                 this.TopMost = false;
                 this.WindowState = FormWindowState.Normal;
@@ -305,8 +305,8 @@ namespace DORTAVEL
             // 回報系統狀態
             await Task.Run(() => SendEndExam());
 
-            // 只有單機版才會執行工作
-            if (modSystem.myConfig.mTestVersion == 1)
+            // 只有網路版才會執行工作
+            if (modSystem.myConfig.mTestVersion == (int)DortaVelCommon.myEnumerator.TestVersion.Network)
             {
                 await Task.Run(() => UploadLogFile());
             }
@@ -357,8 +357,8 @@ namespace DORTAVEL
                         lstFile.Add(tmpFile);
                     }
 
-                    // 單機版才執行的工作
-                    if (modSystem.myConfig.mTestVersion == 1)
+                    // 網路版才執行的工作
+                    if (modSystem.myConfig.mTestVersion == (int)DortaVelCommon.myEnumerator.TestVersion.Network)
                     {
                         modSystem.myLog.WriteLog("frmEnd_Shown()：Start to Upload ScorePaper");
                         await Task.Run(() => modSystem.examData.UploadScoreReport(lstFile, modSystem.myConfig.mUploadMethod));
@@ -371,7 +371,7 @@ namespace DORTAVEL
                     modSystem.myLog.WriteLog("frmEnd_Shown: GenerateScorepaper() " + ex3.Message);
                     MessageBox.Show("GenerateScorepaper(): " + ex3.Message, modSystem.myResource.GetString("APPLICATION", "AppName"), MessageBoxButtons.OK, MessageBoxIcon.Warning);
                     // A failed score paper is done with too, so the screen still closes.
-                    if (modSystem.myConfig.mTestVersion == 1) _bScorePaperDone = true;
+                    if (modSystem.myConfig.mTestVersion == (int)DortaVelCommon.myEnumerator.TestVersion.Network) _bScorePaperDone = true;
                 }
             }
 
@@ -418,7 +418,7 @@ namespace DORTAVEL
             }
 
             // 刪除「桌面路徑(D:)」上[ANS]
-            if (modSystem.myConfig.mTestVersion == 1)
+            if (modSystem.myConfig.mTestVersion == (int)DortaVelCommon.myEnumerator.TestVersion.Network)
             {
                 try
                 {
@@ -543,7 +543,7 @@ namespace DORTAVEL
                 filter.EXAMPLCNO = modSystem.examinee.EXAMPLCNO;
                 filter.EXAMNO = modSystem.examinee.EXAMNO;
                 filter.PCName = modSystem.myConfig.sLocalIP;
-                filter.ClientStatus = (int)modSystem.emClientStatus.Finished;
+                filter.ClientStatus = (int)DortaVelCommon.Constant.ClientStatus.Finished;
 
                 // A false return is turned into an exception so it lands in the same log line as
                 // other failures. Status reporting never stops the end screen.
@@ -726,8 +726,7 @@ namespace DORTAVEL
 
                 if (modSystem.mySubject.bHaveSkillExam)
                 {
-                    frmProgress frmProgress = null;
-                    frmProgress = new frmProgress(0, true);
+                    frmProgress frmProgress = new frmProgress(0, true);
                     // Any progress dialog that does not return OK throws. This skips every later
                     // upload step and leaves _bHaveError set.
                     if (frmProgress.ShowDialog(this) != DialogResult.OK)

@@ -30,7 +30,7 @@ namespace DORTAVEL
             {
                 picSystemName.BackgroundImage = new Bitmap(Image.FromStream(fs));
                 fs.Close();
-            };
+            }
 
              oSource = modSystem.myResource;
             SetUILanguage();          
@@ -277,7 +277,7 @@ namespace DORTAVEL
                 // The examinee is reset so a failed call leaves null instead of the previous
                 // examinee. The result then stays at -1 and shows MSG_Failure.
                 modSystem.examinee = null;
-                int iLoginResult = -1;
+                int iLoginResult = (int)Constant.LoginResult.Failure;
                 try
                 {
                     modSystem.examinee = modSystem.examFlow.ExamineeLogin(modSystem.myConfig.sClientLogin, login, out iLoginResult);
@@ -290,25 +290,25 @@ namespace DORTAVEL
                 string errMsg = "";
                 switch (iLoginResult)
                 {
-                    case -1:
+                    case (int)Constant.LoginResult.Failure:
                         errMsg = oSource.GetString("FORM_Login", "MSG_Failure");
                         break;
-                    case -2:
+                    case (int)Constant.LoginResult.NotExist:
                         errMsg = oSource.GetString("FORM_Login", "MSG_NotExist");
                         break;
-                    case -3:
+                    case (int)Constant.LoginResult.ErrorExamTime:
                         // Cases -3 to -6 read modSystem.examinee, so for them the server must
                         // still return an examinee. A null here would surface through the catch as
                         // a generic message.
                         errMsg = string.Format(oSource.GetString("FORM_Login", "MSG_ErrorExamTime"), Environment.NewLine + modSystem.examinee.EXAMDATE + " " + modSystem.examinee.BGNTIME + "~" + modSystem.examinee.ENDTIME);
                         break;
-                    case -4:
+                    case (int)Constant.LoginResult.LoginTwice:
                         errMsg = oSource.GetString("FORM_Login", "MSG_LoginTwice");
                         // A repeated login needs the supervisor card and password. The card field
                         // is prefilled from the server's record.
                         ShowExamWorker(modSystem.examinee.CARDID);
                         break;
-                    case -5:
+                    case (int)Constant.LoginResult.ExamNoReset:
                         // Only -5 is recorded in modSystem.mLoginResult, for later use outside
                         // this form.
                         modSystem.mLoginResult = iLoginResult;
@@ -511,7 +511,7 @@ namespace DORTAVEL
                             {
                                 picSystemName.BackgroundImage = new Bitmap(Image.FromStream(fs));
                                 fs.Close();
-                            };
+                            }
 
                             txtWarning.Text = oSource.GetString("FORM_Login", "MSG_ConfigUpdated");                            
                         }

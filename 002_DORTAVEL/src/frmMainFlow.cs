@@ -9,7 +9,6 @@ using System.Security.Cryptography;
 using System.IO;
 
 using DortaVelCommon;
-using DortaVelCommon.Data;
 using DortaVelCommon.Filter;
 using DORTAVEL.Model;
 using System.Net.Sockets;
@@ -74,7 +73,7 @@ namespace DORTAVEL
             if (modSystem.mySubject.bHaveSkillExam == true && new frmSkillExam().ShowDialog(this) == DialogResult.OK)
             {
                 #region 操作測驗-作答上傳
-                if (modSystem.myConfig.mTestVersion == 1)
+                if (modSystem.myConfig.mTestVersion == (int)DortaVelCommon.myEnumerator.TestVersion.Network)
                 {
                     try
                     {
@@ -100,7 +99,7 @@ namespace DORTAVEL
                     {
                         DoSkillScoring();
                         //do score progress bar
-                        if (modSystem.myConfig.mTestVersion == 1)
+                        if (modSystem.myConfig.mTestVersion == (int)DortaVelCommon.myEnumerator.TestVersion.Network)
                         {
                             frmProgress frmScoreProgressBar = new frmProgress(1, false);
                             frmScoreProgressBar.ShowDialog(this);
@@ -129,7 +128,7 @@ namespace DORTAVEL
                     DoFillBlankScoring();
 
                     //do score progress bar
-                    if (modSystem.myConfig.mTestVersion == 1)
+                    if (modSystem.myConfig.mTestVersion == (int)DortaVelCommon.myEnumerator.TestVersion.Network)
                     {
                         frmProgress frmScoreProgressBar = new frmProgress(0, false);
                         dialogResult = frmScoreProgressBar.ShowDialog(this);
@@ -164,10 +163,10 @@ namespace DORTAVEL
 
         private void CloseSystem()
         {
-            // When mTestVersion is 2, protection, proxy and firewall are left as they are and the
+            // In the single version, protection, proxy and firewall are left as they are and the
             // program only exits. An exception in one restore step skips the steps after it, but
             // the exit still happens.
-            if(modSystem.myConfig.mTestVersion != 2)
+            if(modSystem.myConfig.mTestVersion != (int)DortaVelCommon.myEnumerator.TestVersion.Single)
             {
                 try
                 {
@@ -203,7 +202,7 @@ namespace DORTAVEL
             sFilter.EXAMPLCNO = modSystem.examinee.EXAMPLCNO;
             sFilter.EXAMNO = modSystem.examinee.EXAMNO;
             sFilter.PCName = modSystem.myConfig.sLocalIP;
-            sFilter.ClientStatus = (int)DORTAVELStatus.SkillScoring;
+            sFilter.ClientStatus = (int)Constant.ClientStatus.SkillScoring;
 
             try
             {
@@ -237,7 +236,7 @@ namespace DORTAVEL
             //Copy Score.txt to FileRouteAdd
             try
             {
-                if (modSystem.myConfig.mTestVersion != 1 && modSystem.examinee.FileRouteAdd != "" &&  Directory.Exists(modSystem.examinee.FileRouteAdd))
+                if (modSystem.myConfig.mTestVersion != (int)DortaVelCommon.myEnumerator.TestVersion.Network && modSystem.examinee.FileRouteAdd != "" &&  Directory.Exists(modSystem.examinee.FileRouteAdd))
                 {
                     var scoreLog = Path.Combine(Application.StartupPath, "T3OASCORE.LOG");
                     if (System.IO.File.Exists(scoreLog))

@@ -33,7 +33,7 @@ namespace DORTAVEL {
             this.MaximumSize = this.Size;
             this.MinimumSize = this.Size;
             this.Text = string.Format(oSource.GetString("FORM_Notice", "FRM_TEXT"), oExaminee.SUBNAME);
-            if (modSystem.myConfig.mTestVersion == 2)
+            if (modSystem.myConfig.mTestVersion == (int)DortaVelCommon.myEnumerator.TestVersion.Single)
                 labTitle.Text = string.Format(oSource.GetString("FORM_Notice", "LAB_TitleSingle"), oExaminee.ID, oExaminee.NAME);
             else if (oExaminee.ITEMCLASSNAME.ToUpper().StartsWith("TQC")) {
                 // The paper number is the last segment of DIRADD after its final backslash. With
@@ -77,7 +77,7 @@ namespace DORTAVEL {
             bFromLastSCR = false;
             bFromANSBAK = false;
             //如果是單機考試，不需詢問由ANS.BAK或SCRCenter取回檔案
-            if (modSystem.myConfig.mTestVersion != 2) {
+            if (modSystem.myConfig.mTestVersion != (int)DortaVelCommon.myEnumerator.TestVersion.Single) {
                 bool bHaveLastSCR = false;
                 //有技能或填充考科，檢查上次繳交檔才是有需意義
                 if (modSystem.mySubject.bHaveSkillExam || modSystem.mySubject.bHaveFillBlankExam) {
@@ -294,7 +294,7 @@ namespace DORTAVEL {
                         modSystem.mySubject.sHMACKey = oExamOnlineConfig.HMACKey;
                         // Only the exact string "YES" turns on online testing. Comparison is case
                         // sensitive.
-                        modSystem.mySubject.UseOnlineTest = (oExamOnlineConfig.UseStatus == "YES" ? true : false);
+                        modSystem.mySubject.UseOnlineTest = oExamOnlineConfig.UseStatus == "YES";
                         modSystem.myLog.WriteLog("frmNotice:Finish to get examOnlineConfig(SubjectNo=" + modSystem.mySubject.SubjectNo + ")");
                     }
                     //取得技能考科的評分配置資訊
@@ -385,7 +385,6 @@ namespace DORTAVEL {
             }
         }
         private void bkw_ProgressChanged(object sender, ProgressChangedEventArgs e) {
-            StateObject oStateObject = (StateObject)e.UserState;
         }
         /// <summary>
         /// Runs on the UI thread after the worker finishes. Any message, from a worker error or
@@ -397,7 +396,7 @@ namespace DORTAVEL {
             if (e.Error != null) {
                 sMessage = e.Error.ToString();
             }
-            else if (oStateObject.sMessage.ToString() != "") {
+            else if (oStateObject.sMessage != "") {
                 sMessage = oStateObject.sMessage;
             }
             if (sMessage != "") {

@@ -37,7 +37,7 @@ namespace DORTAVEL
         private void SetUILanguage()
         {
             labEXAMNO.Text = string.Format(modSystem.myResource.GetString("FORM_ScoreList", "LAB_EXAMNO"), modSystem.examinee.EXAMNO);
-            if (modSystem.myConfig.mTestVersion == 2)
+            if (modSystem.myConfig.mTestVersion == (int)DortaVelCommon.myEnumerator.TestVersion.Single)
             {
                 labID.Text = string.Format(modSystem.myResource.GetString("FORM_ScoreList", "LAB_LoginSingle"), modSystem.examinee.ID);
             }
@@ -73,9 +73,9 @@ namespace DORTAVEL
                     bShowScore = true;
                 }
 
-                // Test version 2 uses the single-subject layout, which has a score summary panel.
+                // The single version uses its own layout, which has a score summary panel.
                 // Other versions use the panel for uploaded files and show no totals.
-                if (modSystem.myConfig.mTestVersion == 2)
+                if (modSystem.myConfig.mTestVersion == (int)DortaVelCommon.myEnumerator.TestVersion.Single)
                 {
                     AdjustLocation_Single(bShowScore);
                     LoadScore_Single(bShowSTDAns, bShowScore);
@@ -331,14 +331,14 @@ namespace DORTAVEL
                 if ((modSystem.examinee.SkillAutoScore == true) && (ShowScore == true))
                 {
                     // 有測驗科與檢定科，且有計分
-                    pH = Convert.ToInt32((double)H * 0.35);
+                    pH = Convert.ToInt32(H * 0.35);
                     panelCourse.Height = pH;
                     // Child controls are sized to the panel height minus their own Top minus 1, so
                     // the grid ends one pixel inside the panel.
                     dgvCourse.Height = panelCourse.Height - dgvCourse.Top - 1;
 
                     panelFillBlank.Top = panelCourse.Top + panelCourse.Height;
-                    pH = Convert.ToInt32((double)H * 0.50);
+                    pH = Convert.ToInt32(H * 0.50);
                     panelFillBlank.Height = pH;
 
                     txtAutoScore.Height = panelFillBlank.Height - txtAutoScore.Top - 1;
@@ -359,7 +359,7 @@ namespace DORTAVEL
                 else
                 {
                     // 有測驗科與檢定科
-                    pH = Convert.ToInt32((double)H * 0.90);
+                    pH = Convert.ToInt32(H * 0.90);
                     panelCourse.Height = pH;
                     dgvCourse.Height = panelCourse.Height - dgvCourse.Top - 1;
 
@@ -372,12 +372,12 @@ namespace DORTAVEL
             else if (modSystem.mySubject.bHaveCourseExam == true && modSystem.mySubject.bHaveFillBlankExam == true)
             {
                 //has Exam and FillBlank exam
-                pH = Convert.ToInt32((double)H * 0.35);
+                pH = Convert.ToInt32(H * 0.35);
                 panelCourse.Height = pH;
                 dgvCourse.Height = panelCourse.Height - dgvCourse.Top - 1;
 
                 panelFillBlank.Top = panelCourse.Top + panelCourse.Height;
-                pH = Convert.ToInt32((double)H * 0.50);
+                pH = Convert.ToInt32(H * 0.50);
                 panelFillBlank.Height = pH;
                 dgvFillBlank.Height = panelFillBlank.Height - dgvFillBlank.Top - 1;
 
@@ -394,7 +394,7 @@ namespace DORTAVEL
             else if (modSystem.mySubject.bHaveCourseExam == true)
             {
                 //only Exam
-                pH = Convert.ToInt32((double)H * 0.85);
+                pH = Convert.ToInt32(H * 0.85);
                 panelCourse.Height = pH;
                 dgvCourse.Height = panelCourse.Height - dgvCourse.Top - 1;
 
@@ -412,7 +412,7 @@ namespace DORTAVEL
                 if ((modSystem.examinee.SkillAutoScore == true) && (ShowScore == true))
                 {
                     // 只有檢定科且有計分
-                    pH = Convert.ToInt32((double)H * 0.85);
+                    pH = Convert.ToInt32(H * 0.85);
                     panelFillBlank.Height = pH;
                     panelFillBlank.Top = panelCourse.Top;
 
@@ -443,7 +443,7 @@ namespace DORTAVEL
             else if (modSystem.mySubject.bHaveFillBlankExam == true)
             {
                 // 只有操作題
-                pH = Convert.ToInt32((double)H * 0.85);
+                pH = Convert.ToInt32(H * 0.85);
                 panelFillBlank.Height = pH;
                 panelFillBlank.Top = panelCourse.Top;
                 dgvFillBlank.Height = panelFillBlank.Height - dgvFillBlank.Top - 1;
@@ -556,11 +556,11 @@ namespace DORTAVEL
             {
                 if ((modSystem.examinee.SkillAutoScore == true) && (ShowScore == true))
                 {
-                    pH = Convert.ToInt32((double)H * 0.35);
+                    pH = Convert.ToInt32(H * 0.35);
                     panelCourse.Height = pH;
 
                     panelFillBlank.Top = panelCourse.Top + panelCourse.Height;
-                    pH = Convert.ToInt32((double)H * 0.35);
+                    pH = Convert.ToInt32(H * 0.35);
                     panelFillBlank.Height = pH;
 
                     panelSkill.Top = panelFillBlank.Top + panelFillBlank.Height;
@@ -574,7 +574,7 @@ namespace DORTAVEL
                 {
                     // Without an auto-scored skill grid, the file list takes the remaining 25
                     // percent under the multiple-choice grid.
-                    pH = Convert.ToInt32((double)H * 0.75);
+                    pH = Convert.ToInt32(H * 0.75);
                     panelCourse.Height = pH;
 
                     panelSkill.Top = panelCourse.Top + panelCourse.Height;
@@ -590,11 +590,11 @@ namespace DORTAVEL
                 // was found at construction. Otherwise the two grids split the height 50/50.
                 if (_bHaveUploadFile == true)
                 {
-                    pH = Convert.ToInt32((double)H * 0.35);
+                    pH = Convert.ToInt32(H * 0.35);
                     panelCourse.Height = pH;
 
                     panelFillBlank.Top = panelCourse.Top + panelCourse.Height;
-                    pH = Convert.ToInt32((double)H * 0.35);
+                    pH = Convert.ToInt32(H * 0.35);
                     panelFillBlank.Height = pH;
 
                     panelSkill.Top = panelFillBlank.Top + panelFillBlank.Height;
@@ -606,7 +606,7 @@ namespace DORTAVEL
                 }
                 else
                 {
-                    pH = Convert.ToInt32((double)H * 0.50);
+                    pH = Convert.ToInt32(H * 0.50);
                     panelCourse.Height = pH;
 
                     panelFillBlank.Top = panelCourse.Top + panelCourse.Height;
@@ -626,7 +626,7 @@ namespace DORTAVEL
                 if ((modSystem.examinee.SkillAutoScore == true) && (ShowScore == true))
                 {
                     // 只有檢定科且有計分
-                    pH = Convert.ToInt32((double)H * 0.50);
+                    pH = Convert.ToInt32(H * 0.50);
                     panelFillBlank.Height = pH;
                     panelFillBlank.Top = panelCourse.Top;
 
@@ -650,7 +650,7 @@ namespace DORTAVEL
                 if (_bHaveUploadFile == true)
                 {
                     // 只有操作題
-                    pH = Convert.ToInt32((double)H * 0.75);
+                    pH = Convert.ToInt32(H * 0.75);
                     panelFillBlank.Height = pH;
                     panelFillBlank.Top = panelCourse.Top;
 

@@ -23,7 +23,7 @@ namespace DORTAVEL
             _bHaveError = bHaveError;
             SystemResource oSource = modSystem.myResource;
             Text = oSource.GetString("FORM_ScoreList", "FRM_TEXT");
-            labTitle.Text = string.Format(oSource.GetString("FORM_ScoreList", modSystem.myConfig.mTestVersion == 2 ? "LAB_LoginSingle" : "LAB_ID"), modSystem.examinee.ID) + "　" + modSystem.examinee.NAME;
+            labTitle.Text = string.Format(oSource.GetString("FORM_ScoreList", modSystem.myConfig.mTestVersion == (int)DortaVelCommon.myEnumerator.TestVersion.Single ? "LAB_LoginSingle" : "LAB_ID"), modSystem.examinee.ID) + "　" + modSystem.examinee.NAME;
             btnOK.Text = oSource.GetString("FORM_ScoreList", "BTN_OK");
             lvScore.Columns.Add(oSource.GetString("FORM_ScoreList", "DGV_Column1"), 240);
             lvScore.Columns.Add(oSource.GetString("FORM_ScoreList", "DGV_Column4"), 200);

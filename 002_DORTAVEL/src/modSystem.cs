@@ -26,12 +26,6 @@ namespace DORTAVEL
         /// <summary>The skill answer database (&lt;base&gt;TEMP\ANS.MDB).</summary>
         public static string SkillANSDB = "";
 
-        /// <summary>The statuses reported to the server, as Constant.ClientStatus numbers them.</summary>
-        public enum emClientStatus
-        {
-            Finished = Constant.ClientStatus.Finished
-        }
-
         public static void DeleteFolder(string sPath)
         {
             SYSAZAFunctions.modSystem.DeleteFolder(sPath);

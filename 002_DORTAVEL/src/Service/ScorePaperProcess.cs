@@ -913,7 +913,7 @@ namespace DORTAVEL.Service
                 mScoreReport.ReportTitle = modSystem.myResource.GetString("ScoreReport", examinee.ITEMCLASSNAME + "ScoreReportTitle");
 
                 sTemplate = GetTemplate(examinee, iType, sScorepaperSource);
-                DortaVelCommon.ScoreReportFunctions.PrintOut(mScoreReport, sTemplate, (System.Drawing.Printing.PrinterSettings)null);
+                DortaVelCommon.ScoreReportFunctions.PrintOut(mScoreReport, sTemplate, null);
             }
 
             //列印核對單
@@ -923,7 +923,7 @@ namespace DORTAVEL.Service
             mScoreReport.ReportTitle = modSystem.myResource.GetString("ScoreReport", examinee.ITEMCLASSNAME + "CheckReportTitle");
 
             sTemplate = GetTemplate(examinee, iType, sScorepaperSource);
-            DortaVelCommon.ScoreReportFunctions.PrintOut(mScoreReport, sTemplate, (System.Drawing.Printing.PrinterSettings)null);
+            DortaVelCommon.ScoreReportFunctions.PrintOut(mScoreReport, sTemplate, null);
         }
     }
 }
