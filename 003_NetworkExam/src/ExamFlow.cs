@@ -220,7 +220,7 @@ namespace NetworkExam
                         if (oFile.Length > 0)
                         {
                             Common.DoExtract(sLocalFile, sPath, "");
-                            _Log.WriteLog("DownloadANSFile : (finish) upzip " + sLocalFile);
+                            _Log.WriteLog("DownloadANSFile : (finish) unzip " + sLocalFile);
                         }
 
                         File.Delete(sLocalFile);
@@ -259,16 +259,15 @@ namespace NetworkExam
 
                     if (File.Exists(sLocalFile))
                     {
-                        string sPath = sLocalPath;
                         // The destination folder is cleared only after a file arrived, so a failed
                         // download leaves the previous content in place.
-                        modSystem.DeleteFolder(sPath);
-                        Directory.CreateDirectory(sPath);
+                        modSystem.DeleteFolder(sLocalPath);
+                        Directory.CreateDirectory(sLocalPath);
                         FileInfo oFile = new FileInfo(sLocalFile);
                         if (oFile.Length > 0)
                         {
                             Common.DoExtract(sLocalFile, sLocalPath, "");
-                            _Log.WriteLog("DownloadExamImageFile : (finish) upzip " + sLocalFile);
+                            _Log.WriteLog("DownloadExamImageFile : (finish) unzip " + sLocalFile);
                         }
                         File.Delete(sLocalFile);
                     }
@@ -277,8 +276,8 @@ namespace NetworkExam
                 }
                 catch (Exception oExc)
                 {
-                    if (i < 2) _Log.WriteLog("DownloadExamFile(Retry=" + i.ToString() + ") : " + oExc.Message);
-                    else _Log.WriteLogAndThrowException("DownloadExamFile(Retry=" + i.ToString() + ") : " + oExc.Message);
+                    if (i < 2) _Log.WriteLog("DownloadExamImageFile(Retry=" + i.ToString() + ") : " + oExc.Message);
+                    else _Log.WriteLogAndThrowException("DownloadExamImageFile(Retry=" + i.ToString() + ") : " + oExc.Message);
                 }
             }
         }
@@ -346,7 +345,7 @@ namespace NetworkExam
                         if (oFile.Length > 0)
                         {
                             Common.DoExtract(sLocalFile, sPath, "");
-                            _Log.WriteLog("DownloadExamFile : (finish) upzip " + sLocalFile);
+                            _Log.WriteLog("DownloadExamFile : (finish) unzip " + sLocalFile);
                         }
                         File.Delete(sLocalFile);
                     }
@@ -681,10 +680,10 @@ namespace NetworkExam
         }
 
         /// <summary>
-        /// Deletes any earlier zip, builds a new one according to ProgessProcessType and uploads it
+        /// Deletes any earlier zip, builds a new one according to ProgressProcessType and uploads it
         /// by the chosen method.
         /// </summary>
-        public bool UploadANSFile(string sServerPath, UploadANSFilter oFilter, string sZipFile, string sANSFilePath, int ProgessProcessType, string[] ScoreFiles, int mUploadMethod = 0)
+        public bool UploadANSFile(string sServerPath, UploadANSFilter oFilter, string sZipFile, string sANSFilePath, int ProgressProcessType, string[] ScoreFiles, int mUploadMethod = 0)
         {
             bool bResult = false;
 
@@ -694,7 +693,7 @@ namespace NetworkExam
             if (File.Exists(sZipFile))
                 File.Delete(sZipFile);
 
-            if (ProgessProcessType == 0)
+            if (ProgressProcessType == 0)
             {
                 // The backup folder sits at the root of the answer folder's drive, e.g.
                 // "D:\Exam\ANS" gives "D:\ANS.BAK". ReserveANSBAK later copies it back from there.
@@ -734,7 +733,7 @@ namespace NetworkExam
                     _Log.WriteLog("Fail to UploadANSFile(" + sZipFile + ")" + oExc.Message);
                 }
             }
-            else if (ProgessProcessType == 1)
+            else if (ProgressProcessType == 1)
             {
                 Dictionary<string, string> fileLists = new Dictionary<string, string>();
                 if (File.Exists(AppDomain.CurrentDomain.BaseDirectory + "TEMP\\ANS.MDB"))
@@ -866,7 +865,7 @@ namespace NetworkExam
             }
             catch (Exception oExc)
             {
-                _Log.WriteLog("Fail to UploadAPANS()" + oExc.Message);
+                _Log.WriteLog("Fail to UploadSCORE() : " + oExc.Message);
             }
 
             return ret;
@@ -907,14 +906,13 @@ namespace NetworkExam
 
                     if (File.Exists(sLocalFile))
                     {
-                        string sPath = sLocalPath;
-                        modSystem.DeleteFolder(sPath);
-                        Directory.CreateDirectory(sPath);
+                        modSystem.DeleteFolder(sLocalPath);
+                        Directory.CreateDirectory(sLocalPath);
                         FileInfo oFile = new FileInfo(sLocalFile);
                         if (oFile.Length > 0)
                         {
                             Common.DoExtract(sLocalFile, sLocalPath, "");
-                            _Log.WriteLog("DownloadUpdateFile : (finish) upzip " + sLocalFile);
+                            _Log.WriteLog("DownloadUpdateFile : (finish) unzip " + sLocalFile);
                         }
                         File.Delete(sLocalFile);
                     }
@@ -977,17 +975,17 @@ namespace NetworkExam
             if (!File.Exists(ansFile))
                 return pQueryResults;
 
-            IDatabase _DB = DBFunction.GetDBObject(DBFunction.DBType.Access);
-            _DB.sConnectionString = "Provider=Microsoft.Jet.Oledb.4.0;Data Source=" + ansFile + ";Jet OLEDB:Database Password=YOUR_DB_PASSWORD";
+            IDatabase oDB = DBFunction.GetDBObject(DBFunction.DBType.Access);
+            oDB.sConnectionString = "Provider=Microsoft.Jet.Oledb.4.0;Data Source=" + ansFile + ";Jet OLEDB:Database Password=YOUR_DB_PASSWORD";
 
             // Single quotes are doubled and a null argument is treated as an empty string, so the
             // values stay inside their quoted literals.
             string sSQL = "select ExamID,Score from OAANS where ID='" + (sID ?? "").Replace("'", "''") + "' and ExamNo='" + (ExamNo ?? "").Replace("'", "''") + "' order by ExamID";
             try
             {
-                _DB.SetConnection();
+                oDB.SetConnection();
                 System.Data.DataRowCollection pScoreHistory;
-                _DB.ExecSQL(sSQL, out pCheckDBRecordCounts, out pScoreHistory);
+                oDB.ExecSQL(sSQL, out pCheckDBRecordCounts, out pScoreHistory);
                 // The array is sized from the record count reported by the query, so every
                 // returned row gets a slot.
                 pQueryResults = new string[pCheckDBRecordCounts, 2];
@@ -1006,8 +1004,8 @@ namespace NetworkExam
             }
             finally
             {
-                _DB.CloseConnection();
-                _DB = null;
+                oDB.CloseConnection();
+                oDB = null;
             }
 
             return pQueryResults;

@@ -31,7 +31,7 @@ namespace DortaVelCommon.Interface
         void DownloadExamPaper(string sServerPath, string DIRADD, string sLocalFile);
         void DownloadEmptyANSDB(string sServerPath, string DIRADD, string sLocalFile);
         void DownloadANSFile(string sServerPath, string DIRADD, string sLocalPath);
-        bool UploadANSFile(string sServerPath, UploadANSFilter oFilter, string sZipFile, string sANSFilePath, int ProgessProcessType, string[] ScoreFiles, int mUploadMethod = 0);
+        bool UploadANSFile(string sServerPath, UploadANSFilter oFilter, string sZipFile, string sANSFilePath, int ProgressProcessType, string[] ScoreFiles, int mUploadMethod = 0);
         bool UploadANSFileRetry(string sServerPath, UploadANSFilter oFilter, string sZipFile, int mUploadMethod = 0);
         void DeleteScoreFiles(string[] ScoreFiles);
         string[,] ClientGetOAANS(string sID, string ExamNo);

@@ -24,7 +24,7 @@ namespace NetworkExam.WebAPI
 
         private static readonly JavaScriptSerializer oJson = new JavaScriptSerializer { MaxJsonLength = int.MaxValue };
 
-        private static string Q(string sValue)
+        private static string Escape(string sValue)
         {
             return Uri.EscapeDataString(sValue ?? "");
         }
@@ -101,7 +101,7 @@ namespace NetworkExam.WebAPI
         public static void UploadCheckLogAsync(string sUrl, string sLocalFile, string sRemoteFileName, string sClientVersion)
         {
             using (WebClient client = new WebClient())
-                client.UploadData(sUrl + "?FileName=" + Q(sRemoteFileName) + "&ClientVersion=" + Q(sClientVersion), "POST", System.IO.File.ReadAllBytes(sLocalFile));
+                client.UploadData(sUrl + "?FileName=" + Escape(sRemoteFileName) + "&ClientVersion=" + Escape(sClientVersion), "POST", System.IO.File.ReadAllBytes(sLocalFile));
         }
 
         public static bool IsLastSCRExisted(string sUrl, UploadANSFilter oFilter)
@@ -137,9 +137,9 @@ namespace NetworkExam.WebAPI
         /// <summary>Pushes a file: the body is the file, the query string the filter.</summary>
         public static void UploadFileAsync(string sUrl, UploadANSFilter oFilter, string sLocalFile)
         {
-            string sQuery = "?PID=" + Q(oFilter.PID) + "&ID=" + Q(oFilter.ID)
-                + "&ExamNo=" + Q(oFilter.ExamNo) + "&ExamPaperNo=" + Q(oFilter.ExamPaperNo)
-                + "&DIRADD=" + Q(oFilter.DIRADD) + "&FileName=" + Q(oFilter.FileName);
+            string sQuery = "?PID=" + Escape(oFilter.PID) + "&ID=" + Escape(oFilter.ID)
+                + "&ExamNo=" + Escape(oFilter.ExamNo) + "&ExamPaperNo=" + Escape(oFilter.ExamPaperNo)
+                + "&DIRADD=" + Escape(oFilter.DIRADD) + "&FileName=" + Escape(oFilter.FileName);
             using (WebClient client = new WebClient())
                 client.UploadData(sUrl + sQuery, "POST", System.IO.File.ReadAllBytes(sLocalFile));
         }
