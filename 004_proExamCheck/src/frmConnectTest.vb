@@ -91,13 +91,13 @@ Public Class frmConnectTest
             Dim index As Integer = 1
             For Each objServer As clsServer In _colServer
                 Dim lvwItem As System.Windows.Forms.ListViewItem
-                Dim aErrorHandleItem(3) As String
-                aErrorHandleItem(0) = ""
-                aErrorHandleItem(1) = index.ToString
-                aErrorHandleItem(2) = objServer.ServerIP
-                aErrorHandleItem(3) = objServer.ServerName
+                Dim aItemTexts(3) As String
+                aItemTexts(0) = ""
+                aItemTexts(1) = index.ToString
+                aItemTexts(2) = objServer.ServerIP
+                aItemTexts(3) = objServer.ServerName
 
-                lvwItem = New ListViewItem(aErrorHandleItem)
+                lvwItem = New ListViewItem(aItemTexts)
                 ListView1.Items.Add(lvwItem)
 
                 ' Rows are added in collection order, so the 1-based number shown in column "項目"
@@ -138,11 +138,11 @@ Public Class frmConnectTest
 
     Private Sub GetServers()
 
-        Dim bGetResult As Integer = 0
+        Dim mGetResult As Integer = 0
         objSocket.DoGetServer(ClientIP, sTIMESERVER)
         ' Blocks Load until the search reports a non-zero finish code.
-        While bGetResult = 0
-            bGetResult = objSocket.mDoGetServer_Finished()
+        While mGetResult = 0
+            mGetResult = objSocket.mDoGetServer_Finished()
         End While
 
         For Each server As clsServer In objSocket.colServer
@@ -227,12 +227,12 @@ Public Class frmConnectTest
         Dim ServerIP As String = ListView1.Items.Item(SelectIndex).SubItems(2).Text
         ToolStripStatusLabel1.Text = "教師機 " & ServerIP & " 取得連線確認中..."
 
-        Dim obstest As New StateObject(SelectIndex, ServerIP)
+        Dim objState As New StateObject(SelectIndex, ServerIP)
         Dim bw As ComponentModel.BackgroundWorker = New ComponentModel.BackgroundWorker()
         AddHandler bw.DoWork, AddressOf bgwSocket_DoWork
         AddHandler bw.RunWorkerCompleted, AddressOf bgwSocket_RunWorkerCompleted
         bw.WorkerReportsProgress = True
-        bw.RunWorkerAsync(obstest)
+        bw.RunWorkerAsync(objState)
 
     End Sub
 

@@ -140,15 +140,15 @@ Public Class frmExamConfig
                     ' Example: server "SRV01" with txtDATA "\DATA$" gives "\\SRV01\DATA$". The
                     ' three share suffixes come from the disabled designer text boxes, so changing
                     ' those defaults changes every derived path written below.
-                    Dim SAgentC As String = "\\" & t.Text & txtDATA.Text
-                    Dim SAgentSCR As String = "\\" & t.Text & txtSCRcenter.Text
-                    Dim SAgentServer As String = "\\" & t.Text & txtEXAMCENTER.Text
+                    Dim sEXAM As String = "\\" & t.Text & txtDATA.Text
+                    Dim sSYSDIR As String = "\\" & t.Text & txtSCRcenter.Text
+                    Dim sSERVERNAME As String = "\\" & t.Text & txtEXAMCENTER.Text
                     ' All four keys are rewritten together so EXAM, SYSDIR and SERVERNAME always
                     ' point at the same server as TIMESERVER.
                     WriteToINI("Initialize", "TIMESERVER", "\\" & t.Text, sDortaVelINI_FilePath, True)
-                    WriteToINI("Initialize", "EXAM", SAgentC, sDortaVelINI_FilePath, True)
-                    WriteToINI("Initialize", "SYSDIR", SAgentSCR, sDortaVelINI_FilePath, True)
-                    WriteToINI("Initialize", "SERVERNAME", SAgentServer, sDortaVelINI_FilePath, True)
+                    WriteToINI("Initialize", "EXAM", sEXAM, sDortaVelINI_FilePath, True)
+                    WriteToINI("Initialize", "SYSDIR", sSYSDIR, sDortaVelINI_FilePath, True)
+                    WriteToINI("Initialize", "SERVERNAME", sSERVERNAME, sDortaVelINI_FilePath, True)
                 Case "txtZIP_PASS"
                     WriteToINI("Initialize", "ZIP_PASS", t.Text, sDortaVelINI_FilePath, True)
                 Case "txtANSDIR"
@@ -165,13 +165,13 @@ Public Class frmExamConfig
         Try
             Select Case t.Name
                 Case "txtTIMESERVER"
-                    Dim SAgentC As String = "\\" & t.Text & txtDATA.Text
-                    Dim SAgentSCR As String = "\\" & t.Text & txtSCRcenter.Text
-                    Dim SAgentServer As String = "\\" & t.Text & txtEXAMCENTER.Text
+                    Dim sEXAM As String = "\\" & t.Text & txtDATA.Text
+                    Dim sSYSDIR As String = "\\" & t.Text & txtSCRcenter.Text
+                    Dim sSERVERNAME As String = "\\" & t.Text & txtEXAMCENTER.Text
                     WriteToINI("Initialize", "TIMESERVER", "\\" & t.Text, sDortaVelINI_FilePath, True)
-                    WriteToINI("Initialize", "EXAM", SAgentC, sDortaVelINI_FilePath, True)
-                    WriteToINI("Initialize", "SYSDIR", SAgentSCR, sDortaVelINI_FilePath, True)
-                    WriteToINI("Initialize", "SERVERNAME", SAgentServer, sDortaVelINI_FilePath, True)
+                    WriteToINI("Initialize", "EXAM", sEXAM, sDortaVelINI_FilePath, True)
+                    WriteToINI("Initialize", "SYSDIR", sSYSDIR, sDortaVelINI_FilePath, True)
+                    WriteToINI("Initialize", "SERVERNAME", sSERVERNAME, sDortaVelINI_FilePath, True)
                 Case "txtZIP_PASS"
                     WriteToINI("Initialize", "ZIP_PASS", t.Text, sDortaVelINI_FilePath, True)
                 Case "txtANSDIR"

@@ -56,7 +56,7 @@ Module modPublic
         ' GetPrivateProfileString writes at most 511 characters plus the terminator, so longer
         ' values come back cut to that length.
         Dim Buffer As New StringBuilder(512)
-        Dim length As UInt32 = Convert.ToUInt32(512)
+        Dim length As UInt32 = 512
         Try
             uValue = GetPrivateProfileString(sSection, sKey, "", Buffer, length, sINIFile)
             sValue = Trim(Buffer.ToString())
@@ -205,7 +205,7 @@ Module modPublic
     ''' </summary>
     Private Sub GetConfig()
         Dim LoadFile = Application.StartupPath & "\TellaRex_Config.xml"
-        Dim xmlFrameworkNodeList As Xml.XmlNodeList
+        Dim xmlNodeList As Xml.XmlNodeList
         Dim i As Integer
 
         If Not System.IO.File.Exists(LoadFile) Then Exit Sub
@@ -220,73 +220,73 @@ Module modPublic
             End Try
 
             _ConfigFrameworkCount = 0
-            xmlFrameworkNodeList = xmlDoc.SelectNodes("//FrameworkList/Framework")
-            If Not IsNothing(xmlFrameworkNodeList) Then
-                _ConfigFrameworkCount = xmlFrameworkNodeList.Count
+            xmlNodeList = xmlDoc.SelectNodes("//FrameworkList/Framework")
+            If Not IsNothing(xmlNodeList) Then
+                _ConfigFrameworkCount = xmlNodeList.Count
                 _ConfigFrameworkArray = Nothing
                 ' With a count of 0 this makes an empty array, and the loop below does not run.
                 ReDim _ConfigFrameworkArray(_ConfigFrameworkCount - 1)
                 For i = 0 To _ConfigFrameworkCount - 1
                     ' A missing child element leaves that field Nothing rather than "".
-                    If Not xmlFrameworkNodeList(i).SelectSingleNode("./Version") Is Nothing Then
-                        _ConfigFrameworkArray(i).Version = Trim(xmlFrameworkNodeList(i).SelectSingleNode("./Version").InnerText & "")
+                    If Not xmlNodeList(i).SelectSingleNode("./Version") Is Nothing Then
+                        _ConfigFrameworkArray(i).Version = Trim(xmlNodeList(i).SelectSingleNode("./Version").InnerText & "")
                     End If
-                    If Not xmlFrameworkNodeList(i).SelectSingleNode("./ToolsPath") Is Nothing Then
-                        _ConfigFrameworkArray(i).ToolsPath = Trim(xmlFrameworkNodeList(i).SelectSingleNode("./ToolsPath").InnerText & "")
+                    If Not xmlNodeList(i).SelectSingleNode("./ToolsPath") Is Nothing Then
+                        _ConfigFrameworkArray(i).ToolsPath = Trim(xmlNodeList(i).SelectSingleNode("./ToolsPath").InnerText & "")
                     End If
-                    If Not xmlFrameworkNodeList(i).SelectSingleNode("./T3") Is Nothing Then
-                        _ConfigFrameworkArray(i).T3 = Trim(xmlFrameworkNodeList(i).SelectSingleNode("./T3").InnerText & "")
+                    If Not xmlNodeList(i).SelectSingleNode("./T3") Is Nothing Then
+                        _ConfigFrameworkArray(i).T3 = Trim(xmlNodeList(i).SelectSingleNode("./T3").InnerText & "")
                     End If
-                    If Not xmlFrameworkNodeList(i).SelectSingleNode("./LV") Is Nothing Then
-                        _ConfigFrameworkArray(i).LV = Trim(xmlFrameworkNodeList(i).SelectSingleNode("./LV").InnerText & "")
+                    If Not xmlNodeList(i).SelectSingleNode("./LV") Is Nothing Then
+                        _ConfigFrameworkArray(i).LV = Trim(xmlNodeList(i).SelectSingleNode("./LV").InnerText & "")
                     End If
-                    If Not xmlFrameworkNodeList(i).SelectSingleNode("./SV") Is Nothing Then
-                        _ConfigFrameworkArray(i).SV = Trim(xmlFrameworkNodeList(i).SelectSingleNode("./SV").InnerText & "")
+                    If Not xmlNodeList(i).SelectSingleNode("./SV") Is Nothing Then
+                        _ConfigFrameworkArray(i).SV = Trim(xmlNodeList(i).SelectSingleNode("./SV").InnerText & "")
                     End If
-                    If Not xmlFrameworkNodeList(i).SelectSingleNode("./EN") Is Nothing Then
-                        _ConfigFrameworkArray(i).EN = Trim(xmlFrameworkNodeList(i).SelectSingleNode("./EN").InnerText & "")
+                    If Not xmlNodeList(i).SelectSingleNode("./EN") Is Nothing Then
+                        _ConfigFrameworkArray(i).EN = Trim(xmlNodeList(i).SelectSingleNode("./EN").InnerText & "")
                     End If
                 Next
-                xmlFrameworkNodeList = Nothing
+                xmlNodeList = Nothing
             End If
 
             _ConfigOfficeCount = 0
-            xmlFrameworkNodeList = xmlDoc.SelectNodes("//OfficeList/OfficeVersion")
-            If Not IsNothing(xmlFrameworkNodeList) Then
-                _ConfigOfficeCount = xmlFrameworkNodeList.Count
+            xmlNodeList = xmlDoc.SelectNodes("//OfficeList/OfficeVersion")
+            If Not IsNothing(xmlNodeList) Then
+                _ConfigOfficeCount = xmlNodeList.Count
                 _ConfigOfficeArray = Nothing
                 ReDim _ConfigOfficeArray(_ConfigOfficeCount - 1)
                 For i = 0 To _ConfigOfficeCount - 1
-                    If Not xmlFrameworkNodeList(i).SelectSingleNode("./Version") Is Nothing Then
-                        _ConfigOfficeArray(i).Version = Trim(xmlFrameworkNodeList(i).SelectSingleNode("./Version").InnerText & "")
+                    If Not xmlNodeList(i).SelectSingleNode("./Version") Is Nothing Then
+                        _ConfigOfficeArray(i).Version = Trim(xmlNodeList(i).SelectSingleNode("./Version").InnerText & "")
                     End If
                     _ConfigOfficeArray(i).bCheckActivated = False
                     ' Only the presence of the element matters; its content is ignored.
-                    If Not xmlFrameworkNodeList(i).SelectSingleNode("./CheckActivated") Is Nothing Then
+                    If Not xmlNodeList(i).SelectSingleNode("./CheckActivated") Is Nothing Then
                         _ConfigOfficeArray(i).bCheckActivated = True
                     End If
                 Next
-                xmlFrameworkNodeList = Nothing
+                xmlNodeList = Nothing
             End If
 
             _ConfigComponentCount = 0
-            xmlFrameworkNodeList = xmlDoc.SelectNodes("//ComponentList/Component")
-            If Not IsNothing(xmlFrameworkNodeList) Then
-                _ConfigComponentCount = xmlFrameworkNodeList.Count
+            xmlNodeList = xmlDoc.SelectNodes("//ComponentList/Component")
+            If Not IsNothing(xmlNodeList) Then
+                _ConfigComponentCount = xmlNodeList.Count
                 _ConfigComponentArray = Nothing
                 ReDim _ConfigComponentArray(_ConfigComponentCount - 1)
                 For i = 0 To _ConfigComponentCount - 1
-                    If Not xmlFrameworkNodeList(i).SelectSingleNode("./ComponentName") Is Nothing Then
-                        _ConfigComponentArray(i).Name = Trim(xmlFrameworkNodeList(i).SelectSingleNode("./ComponentName").InnerText & "")
+                    If Not xmlNodeList(i).SelectSingleNode("./ComponentName") Is Nothing Then
+                        _ConfigComponentArray(i).Name = Trim(xmlNodeList(i).SelectSingleNode("./ComponentName").InnerText & "")
                     End If
-                    If Not xmlFrameworkNodeList(i).SelectSingleNode("./ComponentFullName") Is Nothing Then
-                        _ConfigComponentArray(i).FullName = Trim(xmlFrameworkNodeList(i).SelectSingleNode("./ComponentFullName").InnerText & "")
+                    If Not xmlNodeList(i).SelectSingleNode("./ComponentFullName") Is Nothing Then
+                        _ConfigComponentArray(i).FullName = Trim(xmlNodeList(i).SelectSingleNode("./ComponentFullName").InnerText & "")
                     End If
-                    If Not xmlFrameworkNodeList(i).SelectSingleNode("./ToolsPath") Is Nothing Then
-                        _ConfigComponentArray(i).ToolsPath = Trim(xmlFrameworkNodeList(i).SelectSingleNode("./ToolsPath").InnerText & "")
+                    If Not xmlNodeList(i).SelectSingleNode("./ToolsPath") Is Nothing Then
+                        _ConfigComponentArray(i).ToolsPath = Trim(xmlNodeList(i).SelectSingleNode("./ToolsPath").InnerText & "")
                     End If
                 Next
-                xmlFrameworkNodeList = Nothing
+                xmlNodeList = Nothing
             End If
         Catch ex As Exception
             MessageBox.Show("載入設定檔發生意外錯誤：" & LoadFile & "," & ex.Message, cExeProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
